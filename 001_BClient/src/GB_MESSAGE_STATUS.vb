@@ -1,0 +1,4 @@
+Public Enum GB_MESSAGE_STATUS As Short
+    GB_MESSAGE_STATUS_LOW = 1
+    GB_MESSAGE_STATUS_HIGH = 2
+End Enum

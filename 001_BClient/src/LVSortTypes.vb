@@ -1,0 +1,4 @@
+Public Enum LVSortTypes As Short
+    lvAscending = 0
+    lvDescending = 1
+End Enum
