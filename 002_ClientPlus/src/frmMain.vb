@@ -16,7 +16,7 @@ Public Class frmMain
     Private pathData As String = ""
     Private versBClient As String = ""
 
-    Private StorePath As String = "Example Bank"
+    Private StorePath As String = "DorveLix.Net"
     Private PARAM_VERSION As String = "V"
     Private q_message As String = ""
     Private StatSeans As Integer = 0

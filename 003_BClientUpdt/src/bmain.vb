@@ -239,7 +239,7 @@ Module bmain
     Public user_proxy As String = ""
     Public psw_proxy As String = ""
     Public IfrmStart As frmMain
-    Public StorePath As String = "ExampleBank.Net"
+    Public StorePath As String = "DorveLix.Net"
     Public pathData As String = ""
     Public pathWork As String = Application.StartupPath
     Public prog_vers As String = ""
