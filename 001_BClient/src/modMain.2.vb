@@ -12,11 +12,6 @@ Partial Module modMain
 
 
 #Region "Variables"
-    Public CFunctions As colFunction
-    Public opt As clsOptions
-    Public flagModeIsAuto As Boolean
-    Private psw As String
-    Public cntEvents As Integer
 #End Region
 
 

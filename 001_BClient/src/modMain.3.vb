@@ -8,19 +8,12 @@ Imports Microsoft.Win32
 
 Partial Module modMain
 
-    Public C_PASW_LENGHT As Integer
 
-    Public db As clsAccess
 
-    Public ClientUS As clsClient
 
-    Public Keys As colKey
 
-    Public pathData As String
 
-    Public IfrmStart As frmStart
 
-    Public myFInfo As FileVersionInfo
 
 
     ''' <summary>
@@ -70,7 +63,6 @@ Partial Module modMain
         Return param.Replace("""", " ")
     End Function
 
-    Public listTempFiles As List(Of String)
 
     Public Sub CleaTempFiles()
         Dim key As String
@@ -311,7 +303,6 @@ Partial Module modMain
     End Function
 
 
-    Public isWorkedInMessage As Boolean
 
     'Поиск входящих сообщений
     Public Function INMessage() As Boolean

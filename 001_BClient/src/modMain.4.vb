@@ -5,11 +5,6 @@ Imports System.IO
 Imports System.Text
 
 Partial Module modMain
-    Public L_ALL_RSCHET As String
-    Public C_PASW_IS_MIXED As Short
-    Public С_FOLDER_OLD_KEYS As String
-    Public cFILTER As clsFilter
-    Public sMac As String
 
 	''' <summary>
 	''' Mixes two strings, taken as code page 1251 bytes, into a marker character followed by nlen -

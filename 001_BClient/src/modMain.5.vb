@@ -9,41 +9,16 @@ Partial Module modMain
 #Region "--- Public Declarations ---"
 
 
-    ''' <summary>
-    ''' Selects the OLE DB provider string CompactBD uses for compaction.
-    ''' </summary>
-    Public USE_ACE_ELSE_JET As Boolean
-
-    Private PARAM_VERSION As String
 
 
-    Private fbanks As BClient.frmBank
-    Public ClientCount As Short
-
-    Public pathWork As String
 
 
-    Public cJob As BClient.clsJob
-
-    Public isStartExchange As Boolean
-    ''' <summary>
-    ''' Ticks since the last timeout check; TimeDog resets it at every IPTimeOut.
-    ''' </summary>
-    Public cnt_timer As Integer
-    ''' <summary>
-    ''' Remaining timeout periods before TimeDog stops waiting for the exchange process.
-    ''' </summary>
-    Public cnt_seans As Integer
 
 
-    ''' <summary>
-    ''' Collects debug trace lines only while isDebugMode is on.
-    ''' </summary>
-    Public hiddenTx As String
-    Public isDebugMode As Boolean
 
-    Private mLockObj As Object
-    Private bFlagTimeDog As Boolean
+
+
+
 
 #End Region
 
@@ -178,7 +153,6 @@ Partial Module modMain
     End Function
 
 
-    Private last_path As String
     Public Function AddClientToBase() As Integer
         Dim fname As String = ""
         Dim cbase As String = ""

@@ -9,17 +9,8 @@ Imports FastReport.Export
 
 Partial Module modMain
 
-    Public myFname As String
-    Public SendRQ As clsO
-    Public iAutoModePeriod As Integer
 
-    Private PARAM_AUTO As String
-    Private PARAM_PROXY_USER As String
-    Private PARAM_PROXY_PSW As String
-    Private PARAM_PROXY_ADDR As String
-    Private PARAM_PROXY_PORT As String
 
-    Private id_updater As Integer
 
     Public Function ExportToFR(ByRef lv As ListView, sheader As String, typ_data As String) As Boolean
         Dim res As Boolean = False

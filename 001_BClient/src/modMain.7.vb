@@ -8,11 +8,6 @@ Imports System.Data.OleDb
 
 Partial Module modMain 'part 7
 
-    Private spathRestore As String
-    Public CQues As colQue
-    Public autoNumClient As Integer
-    Public autoNameExportFile As String
-    Public isBaseRestore As Boolean
 
     Public Function ImportINI(sFileName As String) As Boolean
         Dim ss, p() As String
@@ -436,8 +431,6 @@ contloop:
         ib_warn(id) = False
     End Function
 
-    Private ib_warn() As Boolean
-    Private ib_warn_msg() As String
     ''' <summary>
     ''' True when any warning flag is set.
     ''' </summary>

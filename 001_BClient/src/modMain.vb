@@ -3,6 +3,9 @@ Imports System.IO
 Imports BClient.modString
 Partial Module modMain
 
+    ''' <summary>
+    ''' Selects the OLE DB provider string CompactBD uses for compaction.
+    ''' </summary>
     Public USE_ACE_ELSE_JET As Boolean = False
     Public EMPTY_REQUEST_PLATD As String = L_ZPR + " "
 
@@ -84,7 +87,13 @@ Partial Module modMain
     Private psw As String = ""
     '
     Public isStartExchange As Boolean = False
+    ''' <summary>
+    ''' Ticks since the last timeout check; TimeDog resets it at every IPTimeOut.
+    ''' </summary>
     Public cnt_timer As Integer = 0
+    ''' <summary>
+    ''' Remaining timeout periods before TimeDog stops waiting for the exchange process.
+    ''' </summary>
     Public cnt_seans As Integer = 0
     Public cntEvents As Integer = 0
     Public isWorkedInMessage As Boolean = False
@@ -96,6 +105,9 @@ Partial Module modMain
     '
     Public sMac As String
     Public hshComp As String
+    ''' <summary>
+    ''' Collects debug trace lines only while isDebugMode is on.
+    ''' </summary>
     Public hiddenTx As String = "// "
 
     Public isDebugMode As Boolean = False '"DEBUG" - via command line
