@@ -4,4 +4,5 @@ funSchet = 1
 funMess = 2
 funEvent = 3
 maxFunctions = 4
+funCount = 4
 End Enum

@@ -4,3 +4,9 @@ Public Enum LVItemTypes As Short
     lvBinary = 2
     lvAlphabetic = 3
 End Enum
+Public Enum LVITEM_TYPES As Short
+    LVIT_STRING = 0
+    LVIT_INT = 1
+    LVIT_DECIMAL = 2
+    LVIT_DATETIME = 3
+End Enum

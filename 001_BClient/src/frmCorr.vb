@@ -299,13 +299,13 @@ Public Class frmCorr
     ''' </summary>
     Private Sub lvс_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvс.KeyDown
         Select Case e.KeyCode
-            Case Keys.Add
+            Case System.Windows.Forms.Keys.Add
                 chFind.Checked = True
                 m_isCheckKey = True
-            Case Keys.Subtract
+            Case System.Windows.Forms.Keys.Subtract
                 chFind.Checked = False
                 m_isCheckKey = True
-            Case Keys.Back
+            Case System.Windows.Forms.Keys.Back
                 If e.Control = True Then
 
                 txSearch.Text = ""
@@ -335,7 +335,7 @@ Public Class frmCorr
     End Sub
     Private Sub lvс_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvс.KeyUp, chFind.KeyUp, Me.KeyUp
         Select Case e.KeyCode
-            Case Keys.Delete
+            Case System.Windows.Forms.Keys.Delete
                 IsDelete()
         End Select
     End Sub

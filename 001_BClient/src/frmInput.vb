@@ -21,7 +21,7 @@ Public Class frmInput
     Private Sub txInput_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txInput.KeyUp
         Select Case e.KeyCode
 
-            Case Keys.F2
+            Case System.Windows.Forms.Keys.F2
                 If Not String.IsNullOrEmpty(txInput.Text) Then
                     If Clipboard.ContainsText Then
                         ' The assignment raises TextChanged, so text_in picks up the pasted text.

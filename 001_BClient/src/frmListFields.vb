@@ -219,11 +219,11 @@ Public Class frmListFields
         nonNumberEntered = False
 
         ' Determine whether the keystroke is a number from the top of the keyboard.
-        If e.KeyCode < Keys.D0 OrElse e.KeyCode > Keys.D9 Then
+        If e.KeyCode < System.Windows.Forms.Keys.D0 OrElse e.KeyCode > System.Windows.Forms.Keys.D9 Then
             ' Determine whether the keystroke is a number from the keypad.
-            If e.KeyCode < Keys.NumPad0 OrElse e.KeyCode > Keys.NumPad9 Then
+            If e.KeyCode < System.Windows.Forms.Keys.NumPad0 OrElse e.KeyCode > System.Windows.Forms.Keys.NumPad9 Then
                 ' Determine whether the keystroke is a backspace.
-                If e.KeyCode <> Keys.Back Then
+                If e.KeyCode <> System.Windows.Forms.Keys.Back Then
                     ' A key other than 0-9 or backspace was pressed.
                     ' Set nonNumberEntered to true.
                     nonNumberEntered = True

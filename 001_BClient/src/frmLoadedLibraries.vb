@@ -89,7 +89,7 @@ Public Class frmLoadedLibraries
     End Sub
 
     Private Sub frmLoadedLibraries_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        If e.KeyCode = Keys.Escape Then
+        If e.KeyCode = System.Windows.Forms.Keys.Escape Then
             e.Handled = True
             ' KeyPreview lets the form see Escape first, and suppressing it keeps the list from
             ' acting on the key.

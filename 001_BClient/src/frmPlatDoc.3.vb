@@ -75,7 +75,7 @@ Partial Public Class frmPlatDoc
 
 
                 '--- параметры платежа
-                .Pochta = Left(cmbPochta.Text, 1)
+                .Pochta = Strings.Left(cmbPochta.Text, 1)
                 .NPLAT = tNplat.Text
                 .SPLAT = 0
                 Dim Val1, Val2 As Decimal
@@ -137,7 +137,7 @@ Partial Public Class frmPlatDoc
 
                 With .b
                     '--- получатель
-                    .RSCH = Left(cmbRschb.Text, 20)
+                    .RSCH = Strings.Left(cmbRschb.Text, 20)
 
                     If .RSCH.Length = 0 Then
                         tObj.set_erro(err_list, 4, L_RSH & "ный " & L_SH & " " & L_NAMEB & "я", "")
@@ -158,7 +158,7 @@ Partial Public Class frmPlatDoc
                     .KPP = IIf(Len(Trim(tKPPB.Text)) > 0, tKPPB.Text, "0")
 
                     With .Bank
-                        .Name = Left(tBNameB.Text.Trim, 80)
+                        .Name = Strings.Left(tBNameB.Text.Trim, 80)
                         If .Name.Length = 0 Then
                             tObj.set_erro(err_list, 4, "поле " & L_BANK & " " & L_NAMEB & "я", "")
 
@@ -190,7 +190,7 @@ Partial Public Class frmPlatDoc
                                 ' Only the last three BIC digits decide: "…000" to "…009" or an
                                 ' unparsable tail give no error, "…012" gives 12 and requires the
                                 ' correspondent account.
-                                Int32.TryParse(Right(.BIC, 3), i2)
+                                Int32.TryParse(Strings.Right(.BIC, 3), i2)
                                 If i2 > 9 Then tObj.set_erro(err_list, 4, "поле КорСчет " & L_BANK & "а " & L_NAMEB & "я", "")
                             End If
                         End If

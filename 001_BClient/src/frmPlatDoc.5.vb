@@ -36,7 +36,7 @@ Partial Public Class frmPlatDoc
                tCNameB.KeyDown, tINNA.KeyDown, tF22.KeyDown, tBicA.KeyDown, tBicB.KeyDown, tBNameA.KeyDown, tBNameB.KeyDown, _
                tKschA.KeyDown, tKschB.KeyDown, tCNameA.KeyDown, tStavkaNds.KeyDown
         ' Suppressing the key press stops Enter from inserting a line break.
-        If e.KeyCode = Keys.Enter Then
+        If e.KeyCode = System.Windows.Forms.Keys.Enter Then
             e.Handled = True
             e.SuppressKeyPress = True
         End If

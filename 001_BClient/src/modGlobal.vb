@@ -101,6 +101,9 @@ Module modGlobal 'PlainText 2-byte Unicode /Notification GEMALTO USE DOS866  / C
     Public Const GB_SIGN_DELIMITER As String = "~"
     Public Const GB_SIGN_DELIMITER_ROW As String = vbCrLf
     Public Const GB_DELIM_SCHET As String = ";" 'Разделитель для вторичных данных
+    Public Const CRLF As String = vbCrLf
+    Public Const vbChecked As CheckState = CheckState.Checked
+    Public Const vbUnchecked As CheckState = CheckState.Unchecked
     Public Const GB_SUMMA_FORMAT As String = "### ### ### ##0.00"
     Public Const GB_DATE_FORMAT As String = "dd.mm.yyyy"
     ''' <summary>

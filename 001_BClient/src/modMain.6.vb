@@ -319,8 +319,8 @@ Partial Module modMain
 
     Public Function isUpdate(Optional isReadOnly As Boolean = False) As Boolean
         Dim res As Boolean = False
-        Dim new_exe As String = pathData & "\MAIL\" & My.Application.Info.AssemblyName & "." & NEW_EXE
-        Dim old_exe As String = pathWork & My.Application.Info.AssemblyName & "." & OLD_EXE
+        Dim sNewExe As String = pathData & "\MAIL\" & My.Application.Info.AssemblyName & "." & NEW_EXE
+        Dim sOldExe As String = pathWork & My.Application.Info.AssemblyName & "." & OLD_EXE
         hiddenTx += "pathData=" & pathData & vbCrLf
         hiddenTx += "pathWork=" & pathWork & vbCrLf
         hiddenTx += "OSPlatform=" & My.Computer.Info.OSPlatform & vbCrLf
@@ -329,19 +329,19 @@ Partial Module modMain
             myFInfo = FileVersionInfo.GetVersionInfo(pathWork & myFname & "." & NEW_EXE)
             hiddenTx += "My.FileName=" & myFInfo.FileName & vbCrLf
             hiddenTx += "My.IsDebug=" & myFInfo.IsDebug & vbCrLf
-            If IO.File.Exists(old_exe) Then
-                Dim v_old As String = getVersionBclient(old_exe)
+            If IO.File.Exists(sOldExe) Then
+                Dim v_old As String = getVersionBclient(sOldExe)
                 If v_old.Length = 0 Then
                     v_old = OLD_EXE
                     hiddenTx += "old_prog=OLD_EXE" & vbCrLf
                 Else
                     v_old = v_old.Replace(".", "_")
-                    Dim bres As Boolean = MoveFile(old_exe, pathData & "\BACKUP\" & My.Application.Info.AssemblyName & "_" & v_old & "." & NEW_EXE, True)
-                    hiddenTx += "bres(" & bres & ")=Move(" + old_exe + ")-> " & pathData & "\BACKUP\" & My.Application.Info.AssemblyName & "_" & v_old & "." & NEW_EXE & vbCrLf
+                    Dim bres As Boolean = MoveFile(sOldExe, pathData & "\BACKUP\" & My.Application.Info.AssemblyName & "_" & v_old & "." & NEW_EXE, True)
+                    hiddenTx += "bres(" & bres & ")=Move(" + sOldExe + ")-> " & pathData & "\BACKUP\" & My.Application.Info.AssemblyName & "_" & v_old & "." & NEW_EXE & vbCrLf
                 End If
             End If
             Dim newf As String
-            If Not IO.File.Exists(new_exe) Then
+            If Not IO.File.Exists(sNewExe) Then
                 Dim modules() As String = FindClientExe(pathData & "\MAIL\")
                 hiddenTx += "\MAIL\: modules.Length=" + modules.Length.ToString() + vbCrLf
                 If modules.Length > 0 Then
@@ -358,7 +358,7 @@ Partial Module modMain
                     Return res
                 End If
             Else
-                newf = new_exe
+                newf = sNewExe
             End If
 
             If Not isNewVersion(newf) Then Return res

@@ -33,7 +33,7 @@ Module modZip
 
     Private Const output_length As Short = 32000
 
-    Public Const Z_LEN As Integer = 56
+    Public ReadOnly Z_LEN As Integer = Marshal.SizeOf(GetType(z_stream))
 
     Public Z_version(6) As Byte
 
@@ -196,14 +196,14 @@ Module modZip
             gchOut = GCHandle.Alloc(c_outs, GCHandleType.Pinned)
             gchIn = GCHandle.Alloc(c_ins, GCHandleType.Pinned)
 
-            z.zalloc = Z_NULL
-            z.opaque = Z_NULL
-            z.zfree = Z_NULL
+            z.zalloc = IntPtr.Zero
+            z.opaque = IntPtr.Zero
+            z.zfree = IntPtr.Zero
             z.avail_in = 0
 
             lr = Z_LEN
             z.avail_out = output_length
-            z.next_out = CInt(gchIn.AddrOfPinnedObject)
+            z.next_out = gchIn.AddrOfPinnedObject
 
             zz = gchzl.AddrOfPinnedObject
             zz_d = gchz.AddrOfPinnedObject
@@ -222,7 +222,7 @@ Module modZip
                 If lr < 0 Then Exit Do
 
                 ' call load function from in Array to input if buffer
-                z.next_in = CInt(gchOut.AddrOfPinnedObject)
+                z.next_in = gchOut.AddrOfPinnedObject
                 z.avail_in = lr
 
                 hr = deflate(zz_d, Z_NO_FLUSH)
@@ -231,7 +231,7 @@ Module modZip
                 s_count = s_count + NextSave2(c_ins, b_out, s_count, z.avail_out)
                 z.avail_out = output_length
                 'reinitialise output buffer
-                z.next_out = CInt(gchIn.AddrOfPinnedObject)
+                z.next_out = gchIn.AddrOfPinnedObject
 
                 If hr <> Z_OK Then Exit Do
             Loop While res
@@ -242,7 +242,7 @@ Module modZip
                 s_count = s_count + NextSave2(c_ins, b_out, s_count, z.avail_out)
                 If hr <> Z_OK Then Exit Do
                 z.avail_out = output_length
-                z.next_out = CInt(gchIn.AddrOfPinnedObject)
+                z.next_out = gchIn.AddrOfPinnedObject
             Loop While res
 
             deflateEnd(zz_d)
@@ -322,14 +322,14 @@ Module modZip
             gchOut = GCHandle.Alloc(c_outs, GCHandleType.Pinned)
             gchIn = GCHandle.Alloc(c_ins, GCHandleType.Pinned)
 
-            z.zalloc = Z_NULL
-            z.opaque = Z_NULL
-            z.zfree = Z_NULL
+            z.zalloc = IntPtr.Zero
+            z.opaque = IntPtr.Zero
+            z.zfree = IntPtr.Zero
             z.avail_in = 0
 
             lr = Z_LEN
             z.avail_out = output_length
-            z.next_out = CInt(gchOut.AddrOfPinnedObject)
+            z.next_out = gchOut.AddrOfPinnedObject
 
             zz = gchzl.AddrOfPinnedObject
             zz_d = gchz.AddrOfPinnedObject
@@ -348,7 +348,7 @@ Module modZip
                 lr = NextLoad2(b_in, c_ins, ptr_ref)
                 If lr < 0 Then Exit Do
 
-                z.next_in = CInt(gchIn.AddrOfPinnedObject)
+                z.next_in = gchIn.AddrOfPinnedObject
                 z.avail_in = lr
 
                 hr = inflate(zz_d, Z_NO_FLUSH)
@@ -357,7 +357,7 @@ Module modZip
                 s_count = s_count + NextSave2(c_outs, b_out, CInt(s_count), z.avail_out)
                 z.avail_out = output_length
                 'reinitialise output buffer
-                z.next_out = CInt(gchOut.AddrOfPinnedObject)
+                z.next_out = gchOut.AddrOfPinnedObject
 
                 If hr <> Z_OK Then Exit Do
             Loop While res
@@ -368,7 +368,7 @@ Module modZip
                 s_count = s_count + NextSave2(c_outs, b_out, CInt(s_count), z.avail_out)
                 If hr <> Z_OK Then Exit Do
                 z.avail_out = output_length
-                z.next_out = CInt(gchOut.AddrOfPinnedObject)
+                z.next_out = gchOut.AddrOfPinnedObject
             Loop While res
 
             inflateEnd(zz_d)
