@@ -126,6 +126,7 @@ Public Class frmMain
 
         If String.IsNullOrEmpty(surl) Then surl = addr_info
         If surl.Length = 0 OrElse surl.IndexOf("/"c, surl.Length - 1) < 0 Then surl = surl & "/"
+        addr_info = surl 'файлы берутся с того же адреса, что и Info.xml
 
         cLOG.WriteLog("Прием обновлений с сайта  " & UCase(surl))
         ViewMsg("Установление соединения...")
