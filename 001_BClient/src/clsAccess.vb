@@ -37,7 +37,7 @@ Public Class clsAccess
         End If
         ' ADOX is bound late by ProgID, so no interop reference is needed; Create makes the file
         ' from the provider string.
-        Dim o As Object = Activator.CreateInstance(Type.GetTypeFromProgID("ADOX.Catalog"))
+        Dim o As Object = CreateObject("ADOX.Catalog")
         Dim params() As Object = New Object() {sProvider}
         Dim isok As Boolean = False
         Try
@@ -48,8 +48,9 @@ Public Class clsAccess
             Else
                 MessageBox.Show(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & dbName, L_ERR & " создания " & L_BAZA & "ы", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
-            ' Releases the COM catalog at once instead of waiting for finalization.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(o)
+            ' Releases a COM catalog at once instead of waiting for finalization (the stand-in under
+            ' Mono is no COM object, and ReleaseComObject would throw on it).
+            If System.Runtime.InteropServices.Marshal.IsComObject(o) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(o)
             o = Nothing
             GC.Collect()
             Return isok

@@ -618,7 +618,7 @@ Partial Module modMain
                 CP = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
             End If
 
-            Dim cmdJETcompact As Object = Activator.CreateInstance(Type.GetTypeFromProgID("JRO.JetEngine"))
+            Dim cmdJETcompact As Object = CreateObject("JRO.JetEngine")
 
             Dim oParams() As Object = New Object() {CP & pathData & bdName, CP & pathData & bdatName & ";Jet OLEDB:Engine Type=4"}
 
@@ -638,7 +638,7 @@ Partial Module modMain
             If System.IO.File.Exists(pathData & bdatName) Then System.IO.File.Delete(pathData & bdatName)
 
             cmdJETcompact.GetType.InvokeMember("CompactDatabase", System.Reflection.BindingFlags.InvokeMethod, Nothing, cmdJETcompact, oParams)
-            Runtime.InteropServices.Marshal.ReleaseComObject(cmdJETcompact)
+            If Runtime.InteropServices.Marshal.IsComObject(cmdJETcompact) Then Runtime.InteropServices.Marshal.ReleaseComObject(cmdJETcompact)
 
             ' File.Move throws if the target exists, so the previous backup is deleted before the
             ' current file replaces it.
