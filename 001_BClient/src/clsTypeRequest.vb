@@ -1,8 +1,8 @@
 Imports System.Data.Common
 
 ''' <summary>
-''' A message type from table common: comname is its name, comcode its code and comattr the
-''' one-letter key (Т, Б, Д, С, В, К) that CreateMessageObject and the message files use.
+''' A message type from table common: comname is its name, comcode its code, whose first letters
+''' (Т, Б, Д, С, В, К) are the key that CreateMessageObject and the message files use.
 ''' </summary>
 Public Class clsTypeRequest
     Public Name As String = ""
@@ -12,7 +12,7 @@ Public Class clsTypeRequest
     Public Function FromFields(ByRef fld As DbDataReader) As Boolean
         Name = ("" & fld("comname").ToString).Trim
         Code = ("" & fld("comcode").ToString).Trim
-        key = ("" & fld("comattr").ToString).Trim
+        key = Left(Code, 2)
         Return key.Length > 0
     End Function
 End Class
