@@ -54,10 +54,9 @@ INSERT INTO bank (bankid, bankbic, bankname, bankksch, bankcity)
 INSERT INTO client (idcln, clncodpred, clnkpred, clnname, clnbic, clnstatus, clndogovor, clninn,
     clnkpp, clnokato, clnmainid, clncrc, max_sign_doc, clnpassword)
     VALUES (1, '1001', '1', 'ООО "ОБРАЗЕЦ"', '045773756', '', '№ 1001 от 01.01.2020', '5902123458',
-    '590201001', '57401000000', 0, 0, 1,
-    -- clnpassword, PLACEHOLDER: to be replaced by Mixer(CompanyName, demo password, C_PASW_LENGHT)
-    -- (modMain.4.vb) as clsClient.Proc stores it (a ' in it becomes `).
-    'PASSWORD-PLACEHOLDER');
+    '590201001', '57401000000', 0, 0, 0,
+    -- clnpassword: Mixer("Example Bank", "demo", C_PASW_LENGHT) as ChangeP / clsClient.Proc store it.
+    char(3,27,32,76,65,82,64,68,1103,116,81,91,95,127,124,104,101,126));
 
 -- An open account: the code saves a close date before 1991 as 1991-01-01 and takes it as open.
 INSERT INTO schet (idcln, nsch, schnnsch, schname, schtype, schnote, schdopen, schdclose, schupdated)

@@ -53,7 +53,7 @@ Public Class clsClient
                     With Schets
                         .DateBegin = #1/1/1000#
                         .DateEnd = #1/1/1000#
-                        GetFromDB = .GetFromDB(Nothing, Nothing)
+                        GetFromDB = .GetFromDB()
                     End With
 
                 End If

@@ -1465,7 +1465,7 @@ finb:
         sch.sNSCH = ClientUS.GetNSCH(RSCH)
         sch.DateBegin = dt
         sch.DateEnd = dt
-        sch.GetFromDB(Nothing, Nothing)
+        sch.GetFromDB()
         If sch.Count < 1 Then
             Exit Function
         End If
