@@ -105,7 +105,7 @@ Module modKey
     Public Function ReadKey(ByVal kType As KEY_TYPE, ByRef idClient As Integer, _
                             ByVal fName As String, ByRef key As clsKey) As Boolean
         Dim handleKeyResult As GCHandle, handleOwner As GCHandle, handleResult As GCHandle
-        Dim fileSource As IntPtr, lenPtr As Integer
+        Dim fileSource As IntPtr, lenPtr As Long
         Dim ptrKey As IntPtr, ptrKeyP As IntPtr, ptrOwner As IntPtr, ptrLenOwner As IntPtr, ptrID As IntPtr
         Dim keyResult() As Byte, owner() As Byte, ret As Boolean
         Dim res As var_block = New var_block
@@ -121,9 +121,9 @@ Module modKey
             handleOwner = GCHandle.Alloc(keyResult, GCHandleType.Pinned) : ptrKey = handleOwner.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(owner, GCHandleType.Pinned) : ptrOwner = handleResult.AddrOfPinnedObject
             handleKeyResult = GCHandle.Alloc(res, GCHandleType.Pinned)
-            ' The pinned address is taken as a 32-bit integer plus a field offset, so this
-            ' arithmetic assumes a 32-bit process.
-            lenPtr = handleKeyResult.AddrOfPinnedObject.ToInt32
+            ' The pinned address is taken as a 64-bit integer plus a field offset, so this
+            ' arithmetic holds on a 64-bit process.
+            lenPtr = handleKeyResult.AddrOfPinnedObject.ToInt64
             ptrLenOwner = New IntPtr(lenPtr + Marshal.OffsetOf(res.GetType, "LenKey").ToInt32)
             ptrKeyP = New IntPtr(lenPtr + Marshal.OffsetOf(res.GetType, "LenOwner").ToInt32)
             ptrID = New IntPtr(lenPtr + Marshal.OffsetOf(res.GetType, "idClient").ToInt32)
@@ -177,7 +177,7 @@ Module modKey
     Public Function CryptBuffClientID(ByRef SourceForCode As Byte(), lenSource As Integer, ByRef sCryptBuff As String, ByVal idClient As Integer, ByRef result As Integer, Optional bReadPubBankElseClient As Boolean = True) As Boolean
         Dim handleSource As GCHandle, handleDest As GCHandle, handleResult As GCHandle, handleClear As GCHandle
         Dim ptrOwnerOut As IntPtr, ptrKey As IntPtr, ptrKeyPublic As IntPtr
-        Dim lenPtr As Integer
+        Dim lenPtr As Long
         Dim cryptBuff As Byte()
         Dim ret As Boolean = False
         Dim varBlock As var_block = New var_block
@@ -208,7 +208,7 @@ Module modKey
             handleSource = GCHandle.Alloc(cryptBuff, GCHandleType.Pinned)
             ptrDest = handleSource.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             ' lenSource comes from the caller, not from SourceForCode.Length, so it must not
@@ -244,7 +244,7 @@ Module modKey
     Public Function DeCryptBuffer(ByRef SourceForDecode As Byte(), ByRef DestForDecode As Byte(), ByRef LenDestBuff As Integer, ByVal idClient As Integer, ByRef result As Integer, Optional bReadPubBankElseClient As Boolean = True) As Boolean
         Dim handleSource As GCHandle, handleResult As GCHandle, handleClear As GCHandle
         Dim ptrOwner As IntPtr, ptrKey As IntPtr, ptrKeyPub As IntPtr
-        Dim lenPtr As Integer, ret As Boolean = False, lenSource As Integer
+        Dim lenPtr As Long, ret As Boolean = False, lenSource As Integer
         Dim varBlock As var_block = New var_block
         Dim ptrSource As IntPtr, ptrDest As IntPtr, ptrLenResult As IntPtr
         Dim key As clsKey
@@ -275,7 +275,7 @@ Module modKey
             handleClear = GCHandle.Alloc(DestForDecode, GCHandleType.Pinned)
             ptrDest = handleClear.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             result = DecodeRsaBuf_b(ptrSource, lenSource, _
@@ -292,9 +292,9 @@ Module modKey
         Finally
             ' Pointers stay zero when the method exits before allocation, so only those that were
             ' allocated are freed.
-            If ptrKey.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrKey)
-            If ptrKeyPub.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrKeyPub)
-            If ptrOwner.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrOwner)
+            If ptrKey <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrKey)
+            If ptrKeyPub <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrKeyPub)
+            If ptrOwner <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrOwner)
             If handleSource.IsAllocated Then handleSource.Free()
             If handleClear.IsAllocated Then handleClear.Free()
             If handleResult.IsAllocated Then handleResult.Free()
@@ -309,7 +309,7 @@ Module modKey
     Public Function CryptBuffByKey(ByRef SourceForCode As Byte(), lenSource As Integer, ByRef sCryptBuff As String, mKey As clsKey, ByRef result As Integer) As Boolean
         Dim handleSource As GCHandle, handleDest As GCHandle, handleResult As GCHandle, handleClear As GCHandle
         Dim ptrOwnerOut As IntPtr, ptrKey As IntPtr, ptrKeyPublic As IntPtr
-        Dim lenPtr As Integer
+        Dim lenPtr As Long
         Dim cryptBuff As Byte()
         Dim ret As Boolean = False
         Dim varBlock As var_block = New var_block
@@ -333,7 +333,7 @@ Module modKey
             handleSource = GCHandle.Alloc(cryptBuff, GCHandleType.Pinned)
             ptrDest = handleSource.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             result = CodeRsaBuf_b(ptrSource, lenSource, _
@@ -362,7 +362,7 @@ Module modKey
     Public Function DeCryptBuffByKey(ByRef SourceForDecode As Byte(), ByRef DestForDecode As Byte(), ByRef LenDestBuff As Integer, mKey As clsKey, ByRef result As Integer) As Boolean
         Dim handleSource As GCHandle, handleResult As GCHandle, handleClear As GCHandle
         Dim ptrOwner As IntPtr, ptrKey As IntPtr, ptrKeyPub As IntPtr
-        Dim lenPtr As Integer, ret As Boolean = False, lenSource As Integer
+        Dim lenPtr As Long, ret As Boolean = False, lenSource As Integer
         Dim varBlock As var_block = New var_block
         Dim ptrSource As IntPtr, ptrDest As IntPtr, ptrLenResult As IntPtr
         Dim key As clsKey
@@ -389,7 +389,7 @@ Module modKey
             handleClear = GCHandle.Alloc(DestForDecode, GCHandleType.Pinned)
             ptrDest = handleClear.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             result = DecodeRsaBuf_b(ptrSource, lenSource, _
@@ -404,9 +404,9 @@ Module modKey
         Catch ex As Exception
 
         Finally
-            If ptrKey.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrKey)
-            If ptrKeyPub.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrKeyPub)
-            If ptrOwner.ToInt32 <> 0 Then Marshal.FreeHGlobal(ptrOwner)
+            If ptrKey <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrKey)
+            If ptrKeyPub <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrKeyPub)
+            If ptrOwner <> IntPtr.Zero Then Marshal.FreeHGlobal(ptrOwner)
             If handleSource.IsAllocated Then handleSource.Free()
             If handleClear.IsAllocated Then handleClear.Free()
             If handleResult.IsAllocated Then handleResult.Free()
@@ -421,7 +421,7 @@ Module modKey
     ''' </summary>
     Public Function GetKeySignFromFile(ByRef fname As String, ByRef ckey As clsKey, _
     Optional ByVal flagConvert As Boolean = True) As String
-        Dim fileSource As IntPtr, lenPtr As Integer
+        Dim fileSource As IntPtr, lenPtr As Long
         Dim ptrKey As IntPtr, ptrKeyP As IntPtr, ptrOwner As IntPtr, ptrLenOwner As IntPtr, ptrID As IntPtr
         Dim keyResult() As Byte, owner() As Byte
         Dim res As var_block = New var_block
@@ -441,7 +441,7 @@ Module modKey
             handleResult = GCHandle.Alloc(keyResult, GCHandleType.Pinned) : ptrKey = handleResult.AddrOfPinnedObject
             handleOwner = GCHandle.Alloc(owner, GCHandleType.Pinned) : ptrOwner = handleOwner.AddrOfPinnedObject
             handleKeyResult = GCHandle.Alloc(res, GCHandleType.Pinned)
-            lenPtr = handleKeyResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleKeyResult.AddrOfPinnedObject.ToInt64
             ' Here the owner length comes back in LenDest, not LenOwner, so the checks and
             ' decoding below read LenDest.
             ptrLenOwner = New IntPtr(lenPtr + Marshal.OffsetOf(res.GetType, "LenDest").ToInt32)
@@ -463,7 +463,7 @@ Module modKey
             End If
         Catch ex As Exception
         Finally
-            If fileSource.ToInt32 <> 0 Then Marshal.FreeHGlobal(fileSource)
+            If fileSource <> IntPtr.Zero Then Marshal.FreeHGlobal(fileSource)
             If handleResult.IsAllocated Then handleResult.Free()
             If handleOwner.IsAllocated Then handleOwner.Free()
             If handleKeyResult.IsAllocated Then handleKeyResult.Free()
@@ -775,7 +775,7 @@ Module modKey
         Dim handleSource As GCHandle, handleDest As GCHandle, handleResult As GCHandle
 
         Dim ptrKey As IntPtr
-        Dim lenPtr As Integer
+        Dim lenPtr As Long
         Dim varBlock As var_block = New var_block
         Dim cryptBuff() As Byte
         Dim iresult As Integer = 1
@@ -786,13 +786,15 @@ Module modKey
         ReDim cryptBuff(SourceForCode.Length * 30)
 
         Try
-            ptrSource = Marshal.StringToHGlobalAnsi(SourceForCode)
+            ' The 1251 bytes are signed, as GetDeSignToStr checks them (Mono's ANSI marshaling is UTF-8).
+            Dim bSource As Byte() = System.Text.Encoding.GetEncoding(1251).GetBytes(SourceForCode)
+            ptrSource = Marshal.AllocHGlobal(bSource.Length + 1) : Marshal.Copy(bSource, 0, ptrSource, bSource.Length)
             ptrKey = Marshal.StringToHGlobalAnsi(ckey.PRIVATE_KEY)
 
             handleSource = GCHandle.Alloc(cryptBuff, GCHandleType.Pinned)
             ptrDest = handleSource.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             ' The return value is the native code. It is 1 when an exception occurs before the
@@ -820,7 +822,7 @@ Module modKey
         Dim handleSource As GCHandle, handleDest As GCHandle, handleResult As GCHandle
 
         Dim ptrKey As IntPtr, ptrKeyPublic As IntPtr, ptrOwner As IntPtr
-        Dim lenPtr As Integer
+        Dim lenPtr As Long
         Dim byteSource As Byte() = System.Text.Encoding.GetEncoding(1251).GetBytes(SourceForCode)
         Dim varBlock As var_block = New var_block
         Dim cryptBuff() As Byte
@@ -836,7 +838,7 @@ Module modKey
             handleSource = GCHandle.Alloc(cryptBuff, GCHandleType.Pinned)
             ptrDest = handleSource.AddrOfPinnedObject
             handleResult = GCHandle.Alloc(varBlock, GCHandleType.Pinned)
-            lenPtr = handleResult.AddrOfPinnedObject.ToInt32
+            lenPtr = handleResult.AddrOfPinnedObject.ToInt64
             ptrLenResult = New IntPtr(lenPtr + Marshal.OffsetOf(varBlock.GetType, "LenDest").ToInt32)
 
             Dim lenSource As Integer, lenDest As Integer
