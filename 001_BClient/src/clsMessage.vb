@@ -45,7 +45,7 @@ Public Class clsMessage
             MessageType = ("" & fld("mestype").ToString).Trim
             Status = "" & fld("messtatus").ToString
             Text = "" & fld("txt").ToString
-            FileName = "" & fld("filename").ToString
+            FileName = "" & fld("mesfile").ToString
             TimeLine = db.getFldDate(fld("dattime"))
             Return IDMessage > 0
         Catch ex As Exception
@@ -66,7 +66,7 @@ Public Class clsMessage
             d.Add("mestype", MessageType)
             d.Add("messtatus", Status)
             d.Add("txt", Text)
-            d.Add("filename", FileName)
+            d.Add("mesfile", FileName)
             d.Add("dattime", TimeLine)
             If IDMessage > 0 Then Return db.dbUpdate("message", d, "where idmes=" & IDMessage)
             d.Add("idcln", idcln)
