@@ -124,7 +124,7 @@ Partial Class frmStart
         '
         'frmStart
         '
-        Me.ClientSize = New System.Drawing.Size(900, 560)
+        Me.ClientSize = New System.Drawing.Size(1150, 600)
         Me.Controls.Add(Me.lv)
         Me.Controls.Add(Me.pnFilter)
         Me.Controls.Add(Me.tbMain)
