@@ -134,8 +134,8 @@ Public Class clsBank
                     n += 1
                     If n > aresult.Length - 1 Then Exit While
                 End While
-                ' Leaves one trailing empty element after the n matches.
-                ReDim Preserve aresult(n)
+                ' Keeps just the n matches (a list box takes no empty element).
+                ReDim Preserve aresult(n - 1)
             Else
                 ' With no matches the array stays at 21 empty slots and IDBank is reset to 0.
                 IDBank = 0

@@ -201,10 +201,9 @@ Public Class clsCorr
                     r += 1
                     If r > aresult.Length - 1 Then Exit While
                 End While
-                ' Leaves one empty slot at the end. For example, 3 matches give length 4 with
-                ' aresult(3) empty, and 21 matches give length 22. With no rows the 21 empty slots
-                ' remain.
-                ReDim Preserve aresult(r)
+                ' Keeps just the r matches (a list box takes no empty element). With no rows the 21
+                ' empty slots remain.
+                ReDim Preserve aresult(r - 1)
             Else
                 IDCorr = 0
             End If

@@ -31,10 +31,10 @@ Public Class colBank
     ''' </summary>
     Public Function GetFromDB(ByVal sbic As String) As Boolean
         Dictionary.Clear()
-        Dim rs As DbDataReader = db.dbSelect("select * from bank where bankbic like '" & Replace(sbic, "'", "''") & "%' order by bankbic", True)
+        Dim rs As DbDataReader = db.dbSelect("select * from bank order by bankbic", True)
         While rs.Read()
             Dim b As New clsBank
-            If b.FromFields(rs) Then Add("k" & b.IDBank, b)
+            If b.FromFields(rs) AndAlso b.BIC.StartsWith(sbic) Then Add("k" & b.IDBank, b)
         End While
         rs.Close()
         Return Count > 0
@@ -48,10 +48,14 @@ Public Class colBank
         GetFromDB(sbic)
         lv.BeginUpdate()
         lv.Items.Clear()
-        For Each b As clsBank In Dictionary.Values
+        For Each b As clsBank In Dictionary.Values.Cast(Of clsBank).OrderBy(Function(x) x.BIC)
             Dim li As New ListViewItem(New String() {b.BIC, b.KSCH, b.Name, b.City}) With {.Tag = b.IDBank}
             If isLocalBankDeleted(b) Then li.ForeColor = Color.Red
             lv.Items.Add(li)
+        Next
+        ' The columns sort by the type of their last row's text, as frmCorr.FillList sets them.
+        For i As Integer = 0 To lv.Columns.Count - 1
+            SetTypeColumn(lv.Columns(i), If(lv.Items.Count > 0, lv.Items(lv.Items.Count - 1).SubItems(i).Text, ""))
         Next
         lv.EndUpdate()
     End Sub

@@ -267,7 +267,7 @@ Public Class frmCorr
 
     Private Sub lvс_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvс.ColumnClick
         Dim colType As Short
-        If Short.TryParse(CType(sender, ListView).Columns(e.Column).Tag.ToString, colType) Then
+        If Short.TryParse("" & CType(sender, ListView).Columns(e.Column).Tag, colType) Then
             lvс.ListViewItemSorter = New ListViewItemComparer(e.Column, colType)
             ' Direction toggles on every click, whichever column is clicked.
             lvс.Sorting = IIf(lvс.Sorting = System.Windows.Forms.SortOrder.Ascending, System.Windows.Forms.SortOrder.Descending, System.Windows.Forms.SortOrder.Ascending)

@@ -59,18 +59,19 @@ Partial Public Class frmPlatDoc
         End Try
     End Sub
 
-    Private Sub txt_KeyUp(ByVal sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles tNazn.Leave, tNazn.KeyUp, tPriority.Leave, tPriority.KeyUp, _
-               tF101.Leave, tF101.KeyUp, tF104.Leave, tF104.KeyUp, tF105.Leave, tF105.KeyUp, tF106.Leave, tF106.KeyUp, _
-               tF107.Leave, tF107.KeyUp, tF108.Leave, tF108.KeyUp, tF109.Leave, tF109.KeyDown, tF110.Leave, tF110.KeyUp, tNplat.KeyUp, tNplat.Leave, _
-               tKPPA.Leave, tKPPA.KeyUp, tKPPB.Leave, tKPPB.KeyUp, tINNB.Leave, tINNB.KeyUp, tCNameB.Leave, tCNameB.KeyUp, _
-               tINNA.Leave, tINNA.KeyUp, tF22.Leave, tF22.KeyUp, tBicA.Leave, tBicA.KeyUp, tBicB.Leave, tBicB.KeyUp, _
-               tBNameA.Leave, tBNameA.KeyUp, tBNameB.Leave, tBNameB.KeyUp, tKschA.Leave, tKschA.KeyUp, tKschB.Leave, tKschB.KeyUp, _
-               tCNameA.Leave, tCNameA.KeyUp, tStavkaNds.Leave, tStavkaNds.KeyUp
-        ' Runs on key release and on leaving the field, so pasted breaks are stripped too.
+    Private Sub txt_KeyUp(ByVal sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles tNazn.KeyUp, _
+               tPriority.KeyUp, tF101.KeyUp, tF104.KeyUp, tF105.KeyUp, tF106.KeyUp, tF107.KeyUp, tF108.KeyUp, tF109.KeyDown, _
+               tF110.KeyUp, tNplat.KeyUp, tKPPA.KeyUp, tKPPB.KeyUp, tINNB.KeyUp, tCNameB.KeyUp, tINNA.KeyUp, tF22.KeyUp, _
+               tBicA.KeyUp, tBicB.KeyUp, tBNameA.KeyUp, tBNameB.KeyUp, tKschA.KeyUp, tKschB.KeyUp, tCNameA.KeyUp, _
+               tStavkaNds.KeyUp
+        ' Runs on key release (the overload below on leaving the field), so pasted breaks are stripped too.
         ReplC10C13(sender)
     End Sub
 
-    Private Sub txt_KeyUp(ByVal sender As Object, e As System.EventArgs)
+    Private Sub txt_KeyUp(ByVal sender As Object, e As System.EventArgs) Handles tNazn.Leave, tPriority.Leave, tF101.Leave, _
+               tF104.Leave, tF105.Leave, tF106.Leave, tF107.Leave, tF108.Leave, tF109.Leave, tF110.Leave, tNplat.Leave, _
+               tKPPA.Leave, tKPPB.Leave, tINNB.Leave, tCNameB.Leave, tINNA.Leave, tF22.Leave, tBicA.Leave, tBicB.Leave, _
+               tBNameA.Leave, tBNameB.Leave, tKschA.Leave, tKschB.Leave, tCNameA.Leave, tStavkaNds.Leave
 
         ReplC10C13(sender)
 

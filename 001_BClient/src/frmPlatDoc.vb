@@ -57,8 +57,8 @@ Partial Public Class frmPlatDoc
     ''' </summary>
     Private listRSHB As String() = {""}
 
-    Private tSimKP As TextBox() = {tSimKP1, tSimKP2, tSimKP3, tSimKP4}
-    Private tKP As TextBox() = {tKP1, tKP2, tKP3, tKP4}
+    Private tSimKP As TextBox()
+    Private tKP As TextBox()
 
     ''' <summary>
     ''' InitializeComponent must run before any control is touched, because every WithEvents control
@@ -66,6 +66,8 @@ Partial Public Class frmPlatDoc
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        tSimKP = {tSimKP1, tSimKP2, tSimKP3, tSimKP4}
+        tKP = {tKP1, tKP2, tKP3, tKP4}
     End Sub
 
     'Форма переопределяет dispose для очистки списка компонентов.

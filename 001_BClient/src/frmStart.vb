@@ -83,7 +83,7 @@ Public Class frmStart
             Case CMD_TO_EXCEL
                 ExportToFR(lv, fun.ToolTipText & " " & DatePeriod(cFILTER.fDateBegin, cFILTER.fDateEnd), fun.Caption)
             Case Else
-                Dim idx As Integer = IIf(lv.SelectedIndices.Count > 0, lv.SelectedIndices(0), -1)
+                Dim idx As Integer = If(lv.SelectedIndices.Count > 0, lv.SelectedIndices(0), -1)
                 If CFunctions.ExecuteCommand(cmd, lv) = G_STATUS_EDIT.GB_SE_SAVE Then RefreshList(idx, True)
         End Select
         CheckMailBox(StBar)

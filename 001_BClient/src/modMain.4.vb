@@ -69,9 +69,13 @@ Partial Module modMain
 	End Function
 
 	Public Sub SetTextBoxStyle(ByRef tb As TextBox, ByVal NewStyle As Integer)
-		Dim e As Integer
-		e = GetWindowLong(tb.Handle.ToInt32, GWL_STYLE)
-		e = SetWindowLong(tb.Handle.ToInt32, GWL_STYLE, e Or NewStyle)
+		' ES_NUMBER as the window style gives it (user32 is not there under Mono): only digits are typed.
+		If (NewStyle And ES_NUMBER) = 0 Then Exit Sub
+		RemoveHandler tb.KeyPress, AddressOf NumberKeyPress
+		AddHandler tb.KeyPress, AddressOf NumberKeyPress
+	End Sub
+	Private Sub NumberKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+		If Not Char.IsDigit(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) Then e.Handled = True
 	End Sub
 
 	Public Function getUnixTime(Optional ByVal year As Integer = 0) As Long
