@@ -256,7 +256,6 @@ Public Class clsClntPlus
 
             DebugLog("[SendCallback]: send_bytes=" + CStr(bytesSent) + ", Connected=" + so.workSocket.Connected.ToString() + ", sock_handle=" + so.workSocket.Handle.ToString())
             bSend = True
-            curState = CheckStatSocket()
         Catch ex As Exception
             DebugLog("[SendCallback]: " + ex.Message)
         End Try
@@ -772,6 +771,7 @@ Public Class clsClntPlus
                         StartTime(10)
                 End Select
             Case 3
+                fu.cntSave = 0  ' the last block is in buf_save already: only what it holds goes to IN.TMP
                 SaveBlockData(True)
             Case 1 'Сеанс передан дальше !
                 Select Case id_typ
@@ -959,7 +959,6 @@ Public Class clsClntPlus
                 ' byte index 9, where the text starts.
                 s_tlg = System.Text.Encoding.GetEncoding(1251).GetString(buf)
                 .s_tlg = Burn(Mid(s_tlg, 10, Leng), .num_client)
-                UnPackBuf = True
             End With
         Catch ex As Exception
             WriteError("[UnPackBuf:] Неверный тип данных ")
