@@ -502,7 +502,6 @@ Public Class clsClntPlus
                 Return 9
 
             Case 2 ' Подтверждение посылки Серверу - продолжаем ожидать ответ 
-                ReDim buf_input(5130)
         End Select
 
         Return 0
