@@ -1,0 +1,148 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports System.Windows.Forms
+Imports System.Xml.Serialization
+
+' ClientPlus's exchange run (frmMain with clsJob and clsClntPlus) against the BankServer stand-in on loopback.
+Public Class ExchangeTests
+    Implements IDisposable
+    Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly data As String = root & "/DorveLix.Net/"
+    Private ReadOnly inbox As String = root & "/inbox/", outbox As String = root & "/outbox/"
+    Private ReadOnly listeners As New List(Of TcpListener)
+    Private boxes As String = ""
+
+    Sub New()
+        For Each d In {"IN", "IN.TMP", "OUT", "MAIL", "BACKUP"}
+            Directory.CreateDirectory(data & d)
+        Next
+        Directory.CreateDirectory(inbox)
+        Directory.CreateDirectory(outbox)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", root)
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        listeners.ForEach(Sub(l) l.Stop())
+        Directory.Delete(root, True)
+    End Sub
+
+    Private Function Listen(serve As Action(Of TcpListener)) As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        listeners.Add(l)
+        Dim t As New Thread(Sub() serve(l)) With {.IsBackground = True}
+        t.Start()
+        Return CType(l.LocalEndpoint, IPEndPoint).Port
+    End Function
+
+    Private Function Server(Optional idClient As Integer = -1) As Integer
+        Return Listen(Sub(l) BankServer.BankServer.Serve(l, inbox, outbox, idClient))
+    End Function
+
+    ' A line to the server that breaks after it has carried `cut` bytes to the client.
+    Private Function Line(port As Integer, cut As Integer) As Integer
+        Return Listen(Sub(l)
+                          Using c = l.AcceptTcpClient(), s As New TcpClient("127.0.0.1", port)
+                              c.GetStream().CopyToAsync(s.GetStream())
+                              Dim b(cut - 1) As Byte, n = 0, k = 1
+                              While n < cut And k > 0
+                                  k = s.GetStream().Read(b, 0, cut - n)
+                                  c.GetStream().Write(b, 0, k)
+                                  n += k
+                              End While
+                          End Using
+                      End Sub)
+    End Function
+
+    ' Writes Job.xml as BClient does (none for port 0) and runs ClientPlus's window until it closes by
+    ' itself, answering its message boxes; returns the Result of Job.xml.end.
+    Private Function Run(Optional port As Integer = 0, Optional count As Short = 1) As String
+        Dim x As New XmlSerializer(GetType(ClientPlus.clsJob))
+        If port > 0 Then
+            Using s = File.Create(data & "Job.xml")
+                x.Serialize(s, New ClientPlus.clsJob With {.idClient = 7, .IPAddress = "127.0.0.1", .IPPort = port, .IPCount = count, .IPTimeOut = 1})
+            End Using
+        End If
+        Dim t As New Thread(Sub()
+                                Dim f As New ClientPlus.frmMain, w As New Windows.Forms.Timer With {.Interval = 200}, n = 0
+                                AddHandler w.Tick, Sub()
+                                                       n += 1
+                                                       For Each b In Application.OpenForms.Cast(Of Form).Where(Function(o) o IsNot f Or n > 600).ToList()
+                                                           boxes &= b.Text
+                                                           b.Close()
+                                                       Next
+                                                   End Sub
+                                w.Start()
+                                Application.Run(f)
+                                w.Dispose()
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        t.Join()
+        Using s = File.OpenRead(data & "Job.xml.end")
+            Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
+        End Using
+    End Function
+
+    <Fact>
+    Sub ExchangeSendsOutAndFetchesIn()
+        Dim up = Enumerable.Range(0, 256).Select(Function(i) CByte(i)).ToArray()
+        Dim down(3000000) As Byte ' its transfer outlasts the client's 10-second answer timeout
+        Call New Random(1).NextBytes(down)
+        File.WriteAllBytes(data & "OUT/pay.dat", up)
+        File.WriteAllBytes(outbox & "st.dat", down)
+        Dim res = Run(Server())
+        Assert.Equal(up, File.ReadAllBytes(inbox & "pay.dat"))
+        Assert.Equal(down, File.ReadAllBytes(data & "IN/st.dat"))
+        Assert.Empty(Directory.GetFiles(data & "OUT"))
+        Assert.Empty(Directory.GetFiles(outbox))
+        Assert.Contains("Передан файл pay.dat (256 байт)", res)
+        Assert.Contains("Принят файл - st.dat, 3000001 байт", res)
+        Assert.False(File.Exists(data & "Job.xml.run"))
+    End Sub
+
+    <Fact>
+    Sub NoJobAsksAndEndsEmpty()
+        Assert.Equal("", Run())
+        Assert.EndsWith("Внимание", boxes) ' (in the test, isUpdate first misses ClientPlus.exe beside the runner)
+    End Sub
+
+    <Fact>
+    Sub ServerRefusesWithBye()
+        File.WriteAllBytes(data & "OUT/pay.dat", {1})
+        File.WriteAllBytes(outbox & "st.dat", {2})
+        Assert.Contains("Ошибка (0)- Клиента нет в списке разрешенных!", Run(Server(5)))
+        Assert.True(File.Exists(data & "OUT/pay.dat"))
+        Assert.Empty(Directory.GetFiles(data & "IN"))
+    End Sub
+
+    <Fact>
+    Sub DownloadResumes()
+        Dim a(4999) As Byte, b(299) As Byte, c(99999) As Byte
+        Dim r As New Random(2)
+        r.NextBytes(a) : r.NextBytes(b) : r.NextBytes(c)
+        File.WriteAllBytes(outbox & "a.dat", a)
+        File.WriteAllBytes(outbox & "b.dat", b)
+        File.WriteAllBytes(data & "IN.TMP/a.dat", a.Take(1000).ToArray()) ' resumed from byte 1001
+        File.WriteAllBytes(data & "IN.TMP/b.dat", New Byte(499) {})        ' longer than b: refused, fetched anew
+        Run(Server())
+        Assert.Equal(a, File.ReadAllBytes(data & "IN/a.dat"))
+        Assert.Equal(b, File.ReadAllBytes(data & "IN/b.dat"))
+        ' lines that break after whole frames and inside one (READY 11 bytes, STARTDATA 23, blocks 529)
+        File.WriteAllBytes(outbox & "c.dat", c)
+        Dim port = Server()
+        For Each cut In {34 + 60 * 529, 34 + 50 * 529 + 200}
+            Run(Line(port, cut))
+            Assert.InRange(New FileInfo(data & "IN.TMP/c.dat").Length, 1, c.Length - 1)
+        Next
+        Run(port)
+        Assert.Equal(c, File.ReadAllBytes(data & "IN/c.dat"))
+    End Sub
+
+    <Fact>
+    Sub IPCountSessions()
+        Dim res = Run(Server(), 3)
+        Assert.Equal(3, Split(res, "Соединение с банком").Length - 1)
+    End Sub
+End Class

@@ -1,6 +1,0 @@
-Public Class Smoke
-    <Fact>
-    Sub Runs()
-        Assert.True(True)
-    End Sub
-End Class
