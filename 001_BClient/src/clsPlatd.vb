@@ -927,6 +927,7 @@ Public Class clsPlatd
                     doc.SetParameterValue("OKATOA", ClientUS.OKATO & vbCrLf)
                     doc.SetParameterValue("DPLAT", DPLAT.ToLongDateString & vbCrLf)
                     ' Pads the text after the amount in words with 100 " =" pairs.
+                    sbufDOP = ""
                     For i3 = 1 To 100
                         sbufDOP = sbufDOP & " ="
                     Next

@@ -193,17 +193,18 @@ Public Class clsSchet
                     ' 09:30 still prints "Справка".
                     Dim ss1 As Date = OperDate.AddDays(1).AddHours(9).AddMinutes(45)
                     If ss1 < DateUpdate Then
-                        outost = "Выписка за " + DateFormat(OperDate) + "  выдана " + Format(DateUpdate, "dd mmmm yyyy HH:MM")
+                        outost = "Выписка за " + DateFormat(OperDate) + "  выдана " + Format(DateUpdate, "dd MMMM yyyy HH:mm")
                     Else
-                        outost = "Справка о состоянии " + L_SH + "а на " + Format(DateUpdate, "dd mmmm yyyy HH:MM")
+                        outost = "Справка о состоянии " + L_SH + "а на " + Format(DateUpdate, "dd MMMM yyyy HH:mm")
                     End If
+                    repFRX.SetParameterValue("H2", outost & vbNewLine)
                     repFRX.SetParameterValue("H3", "Банк """ + L_BNAME + """ (АО) Лицевой " + L_SH + " " + NNSCH + "  " + DateFormat(OperDate) + _
                                              "   " + DateFormat(LastDatePrev) + vbNewLine)
 
                     ' The incoming balance is rebuilt from the stored outgoing balance and the
                     ' day's turnovers. Example: OutOst 1000, Debet 300, Credt 500 gives sumIN 800.
                     ' A positive sum is labelled ПАССИВ; zero or negative is labelled АКТИВ.
-                    sumIN = OutOst + Debet - Credt
+                    sumIN = Me.OutOst + Debet - Credt
                     ' The width is Len("### ### ### ##0.00"), which is 18 characters. Commas are
                     ' turned into dots so the amount prints with a dot separator.
                     outost = "Входящий остаток " & IIf(sumIN > 0, "ПАССИВ", "АКТИВ ") & "  " & ShowCurrency(sumIN, Len("### ### ### ##0.00")).Replace(",", ".")
@@ -233,16 +234,16 @@ Public Class clsSchet
                             DateBegin = OperDate
                             DateEnd = OperDate
                         End If
-                        outost = "Справка о состоянии " + L_SH + "а на " + Format(DateUpdate, "dd mmmm yyyy HH:MM")
+                        outost = "Справка о состоянии " + L_SH + "а на " + Format(DateUpdate, "dd MMMM yyyy HH:mm")
+                        repFRX.SetParameterValue("H2", outost & vbNewLine)
                     End If
-                    repFRX.SetParameterValue("H2", outost & vbNewLine)
 
                     repFRX.SetParameterValue("LS", lsRest & vbNewLine)
 
                     outost = "Всего обороты" + Space(12) + ShowCurrency(Debet, Len("### ### ### ##0.00")).Replace(",", ".") + "  " + ShowCurrency(Credt, Len("### ### ### ##0.00")).Replace(",", ".")
                     repFRX.SetParameterValue("LSO", outost & vbNewLine)
 
-                    outost = "Исходящий остаток " & IIf(OutOst > 0, "ПАССИВ", "АКТИВ ") & " " & ShowCurrency(OutOst, Len("### ### ### ##0.00")).Replace(",", ".")
+                    outost = "Исходящий остаток " & IIf(Me.OutOst > 0, "ПАССИВ", "АКТИВ ") & " " & ShowCurrency(Me.OutOst, Len("### ### ### ##0.00")).Replace(",", ".")
                     repFRX.SetParameterValue("LS2", outost & vbNewLine)
                 End If
                 ' The request prompt appears only for account types containing "РАСЧ". For other
@@ -316,7 +317,7 @@ Public Class clsSchet
                     repFRX.SetParameterValue("H3", "Банк """ + L_BNAME + """ (АО) Лицевой " + L_SH + " " + NNSCH + "  " + DateFormat(OperDate) + _
                                               "   " + DateFormat(LastDatePrev) + vbNewLine)
 
-                    sumIN = OutOst + Debet - Credt
+                    sumIN = Me.OutOst + Debet - Credt
                     outost = "Входящий остаток " & IIf(sumIN > 0, "ПАССИВ", "АКТИВ ") & "  " & ShowCurrency(sumIN, Len("### ### ### ##0.00")).Replace(",", ".")
                     repFRX.SetParameterValue("LS1", outost & vbNewLine)
 
@@ -385,7 +386,7 @@ Public Class clsSchet
                     outost = "Всего обороты" + Space(12) + ShowCurrency(Debet, Len("### ### ### ##0.00")).Replace(",", ".") + "  " + ShowCurrency(Credt, Len("### ### ### ##0.00")).Replace(",", ".")
                     repFRX.SetParameterValue("LSO", outost & vbNewLine)
 
-                    outost = "Исходящий остаток " & IIf(OutOst > 0, "ПАССИВ", "АКТИВ ") & " " & ShowCurrency(OutOst, Len("### ### ### ##0.00")).Replace(",", ".")
+                    outost = "Исходящий остаток " & IIf(Me.OutOst > 0, "ПАССИВ", "АКТИВ ") & " " & ShowCurrency(Me.OutOst, Len("### ### ### ##0.00")).Replace(",", ".")
                     repFRX.SetParameterValue("LS2", outost & vbNewLine)
 
                 End If
@@ -506,7 +507,7 @@ Public Class clsSchet
                 End If
                 IsOneTab = True
             Else
-                sumIN = OutOst + Debet - Credt
+                sumIN = Me.OutOst + Debet - Credt
                 outost = "Входящий остаток " & IIf(sumIN > 0, "ПАССИВ: ", "АКТИВ: ")
                 repFRX.SetParameterValue("LS1", outost)
                 ' The amount goes into the passive or the active column, and the other column gets
@@ -534,13 +535,13 @@ Public Class clsSchet
                 repFRX.SetParameterValue("OBD", ShowCurrency(Debet, Len("### ### ### ##0.00")).Replace(",", "."))
                 repFRX.SetParameterValue("OBK", ShowCurrency(Credt, Len("### ### ### ##0.00")).Replace(",", "."))
 
-                outost = "Исходящий остаток " & IIf(OutOst > 0, "ПАССИВ: ", "АКТИВ: ")
+                outost = "Исходящий остаток " & IIf(Me.OutOst > 0, "ПАССИВ: ", "АКТИВ: ")
                 repFRX.SetParameterValue("LS2", outost)
-                If OutOst > 0 Then
-                    repFRX.SetParameterValue("OSUMP", ShowCurrency(OutOst, Len("### ### ### ##0.00")).Replace(",", "."))
+                If Me.OutOst > 0 Then
+                    repFRX.SetParameterValue("OSUMP", ShowCurrency(Me.OutOst, Len("### ### ### ##0.00")).Replace(",", "."))
                     repFRX.SetParameterValue("OSUMA", " ")
                 Else
-                    repFRX.SetParameterValue("OSUMA", ShowCurrency(OutOst, Len("### ### ### ##0.00")).Replace(",", "."))
+                    repFRX.SetParameterValue("OSUMA", ShowCurrency(Me.OutOst, Len("### ### ### ##0.00")).Replace(",", "."))
                     repFRX.SetParameterValue("OSUMP", " ")
                 End If
                 outost = "Всего " + L_DOC + "ов - " & cntMat + cntAss & ": из них списано - " & cntMat & ", поступило - " & cntAss
@@ -709,10 +710,10 @@ Public Class clsSchet
 
             ' The passive or active side of the closing balance follows this account's OutOst,
             ' while the amount comes from the list.
-            outost = "Исходящий остаток " & IIf(OutOst > 0, "ПАССИВ", "АКТИВ") & " на "
+            outost = "Исходящий остаток " & IIf(Me.OutOst > 0, "ПАССИВ", "АКТИВ") & " на "
             outost = outost & s_shInDate & ":"
             repFRX.SetParameterValue("LS2", outost)
-            If OutOst > 0 Then
+            If Me.OutOst > 0 Then
                 repFRX.SetParameterValue("OSUMP", s_shIN)
                 repFRX.SetParameterValue("OSUMA", " ")
             Else

@@ -117,7 +117,7 @@ Public Class Report
         Return v.ToString()
     End Function
 
-    ''' <summary>The printable lines (String) and pictures (Image); a row of several cells is one line.</summary>
+    ''' <summary>The printable lines (String) and pictures (Image); a row of several cells is one line of its non-empty cells.</summary>
     Friend Function PrintItems() As List(Of Object)
         If mRows Is Nothing Then Prepare()
         Dim items As New List(Of Object)
@@ -131,7 +131,7 @@ Public Class Report
             If t.Count = 1 Then
                 items.AddRange(t(0).Replace(vbCrLf, vbLf).Split(ChrW(10)))
             ElseIf t.Count > 1 Then
-                items.Add(String.Join(" | ", t.Select(Function(s) s.Replace(vbCrLf, " ").Replace(vbLf, " "))))
+                items.Add(String.Join(" | ", t.Where(Function(s) s <> "").Select(Function(s) s.Replace(vbCrLf, " ").Replace(vbLf, " "))))
             End If
             items.AddRange(pics)
         Next
