@@ -111,16 +111,53 @@ Public Class clsMessage
             Case 5 : Return Status
             Case 6 : Return TimeLine.ToString
             Case 7 : Return IIf(InOut = MESSAGE_INOUT.MESAGE_IN, "из " & L_BANK & "а", "в " & L_BANK)
-            Case 8 : Return SubStr(Text, "}", 0)
+            Case 8 : Return SubStr(Text, "}", 1)
         End Select
         Return ""
     End Function
 
+    ''' <summary>
+    ''' Writes the message file into sPath (OUT when empty) as sFileName (when empty "idmes.idcln",
+    ''' ending in the owner's id as INMessage reads it): the line "type|idmes", CRLF and Text,
+    ''' packed by SetMultiText, encrypted and signed with client idcln's keys for the bank.
+    ''' </summary>
     Public Function ToFile(ByVal idcln As Integer, ByVal sPath As String, ByVal sFileName As String) As Boolean
-        Return False
+        Dim b() As Byte, s As String = "", r As Integer
+        If sPath.Length = 0 Then sPath = UnchkPath(pathData) & "\OUT"
+        If sFileName.Length = 0 Then sFileName = IDMessage & "." & idcln
+        b = System.Text.Encoding.GetEncoding(1251).GetBytes(SetMultiText(MessageType & "|" & IDMessage & vbCrLf & Text))
+        If Not CryptBuffClientID(b, b.Length, s, idcln, r) OrElse Not SaveTextToFile(s, chkPath(sPath) & sFileName) Then
+            ResultError = IIf(r = 0, -1, r)
+            Return False
+        End If
+        ResultError = 0
+        FileName = sFileName
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Reads a file that ToFile wrote on the other side (from IN when sPath is empty): decrypted,
+    ''' its signature verified with idOwner's keys, then the type, the answered message and Text.
+    ''' </summary>
     Public Function FromFile(ByVal idOwner As Integer, ByVal sFileName As String, ByVal sPath As String, ByVal isShow As Boolean) As Boolean
+        Dim b() As Byte = Nothing, d() As Byte = Nothing, n As Integer, s As String, i As Integer
+        If sPath.Length = 0 Then sPath = UnchkPath(pathData) & "\IN"
+        Try
+            If LoadBinFile(chkPath(sPath) & sFileName, b) AndAlso DeCryptBuffer(b, d, n, idOwner, ResultError) Then
+                s = GetMultiText(System.Text.Encoding.GetEncoding(1251).GetString(d, 0, n))
+                i = InStr(s, vbCrLf)
+                If i > 1 Then
+                    Dim h() As String = Left(s, i - 1).Split("|")
+                    MessageType = h(0)
+                    IDMessage = Integer.Parse(h(1))
+                    Text = Mid(s, i + 2)
+                    FileName = sFileName
+                    Return True
+                End If
+            End If
+        Catch ex As Exception
+        End Try
+        If isShow Then MSGError("Файл " & sFileName & " не прочитан (" & ResultError & ")", "", True)
         Return False
     End Function
 
