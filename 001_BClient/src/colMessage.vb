@@ -126,9 +126,8 @@ Partial Public Class colMessage
                 If ListView IsNot Nothing Then Call ListView.Items.Remove(ListView.SelectedItems.Item(0))
                 If .InOut = MESSAGE_INOUT.MESSAGE_OUT Then
                     Call GenerateEvent("удл.С", "Удален файл " & .FileName & ": " & SubStr(.Text, "}", 1))
-                    ' Outgoing messages also lose their file in OUT under the current directory,
-                    ' after the event is logged.
-                    s = Directory.GetCurrentDirectory & "\OUT\" & Message.FileName
+                    ' Outgoing messages also lose their file in OUT, after the event is logged.
+                    s = UnchkPath(pathData) & "\OUT\" & Message.FileName
                     If File.Exists(s) Then File.Delete(s)
                 End If
                 Delete = G_STATUS_EDIT.GB_SE_SAVE
