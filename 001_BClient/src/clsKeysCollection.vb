@@ -269,6 +269,7 @@ Public Class clsKeysCollection
                     ' idKey is taken from the owner string, not from a table column.
                     s = key.OwnerGetKEYID()
                     key.idKey = s
+                    key.idSign = rs("id_sign")
                     Me.Add(key)
                 End If
             End While

@@ -639,6 +639,7 @@ Public Class clsOptions
 
             f.chkIMPSignDoc.CheckState = IIf(.DocIMPSignDoc, CheckState.Checked, CheckState.Unchecked)
             f.chkIMPDeleteFile.CheckState = IIf(.DocIMPDeleteFile, CheckState.Checked, CheckState.Unchecked)
+            f.cmbPochta.Items.AddRange(vid_plat)
             f.cmbPochta.Text = .DocVidPlat
             ' Format 2 selects optDocFormat1C and every other value selects optDocFormatPerm. The
             ' separator is editable only for optDocFormatPerm. On read the format is 1 unless

@@ -1712,6 +1712,11 @@ Public Class clsPlatd
                 End With
             End If
             If Not key Is Nothing Then
+                ' A signer's key from the base holds its public part only: the pair is read from the key media.
+                If Not key.KeysInited Then
+                    If Not InitSignClient(ClientUS.idClient, key.idSign) Then Return False
+                    key = Keys.Item(ClientUS.idClient, key.idSign) : pKey = key
+                End If
                 If tmpObj.SignAdd(key) Then
                     GenerateEvent("ЭПДОК", Uword(L_DOC) & " №" & tmpObj.NPLAT & " от " & tmpObj.DPLAT & _
                         " на сумму=" & Trim(ShowCurrency(tmpObj.SPLAT, Len("### ### ### ##0.00"))).Replace(",", ".") & " " & L_PODP & "ан ЭЦП id=" & key.OwnerGetKEYID(True))

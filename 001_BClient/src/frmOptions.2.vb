@@ -107,7 +107,7 @@ Partial Public Class frmOptions
                     ' Mid from the fourth character swaps the prefix, e.g. "PRI_S1.15" becomes
                     ' "PUB_S1.15". The pair is saved from pathData.
                     dbPath = "PUB" & Mid(dbPathBrother, 4)
-                    If ReadKey(KEY_TYPE.K_PRIVATE, ClientUS.idClient, dbPathBrother, cKey) Then
+                    If ReadKey(KEY_TYPE.K_PRIVATE, ClientUS.idClient, pathData & dbPathBrother, cKey) Then
                         sign = Trim(GetKeySign(cKey.PRIVATE_KEY, False))
                         If SaveKeyToBox(pathData & dbPathBrother, pathData & dbPath, sKeyPath & FILE_BOX_SKEY & sign & "." & ClientUS.idClient, strError) = False Then
                             If flagWarningShow Then
@@ -146,7 +146,7 @@ Partial Public Class frmOptions
         If FKeyName.IndexOf(Path.DirectorySeparatorChar) > 0 Then
             sKeyPath = FKeyName
         Else
-            sKeyPath = GetPathKey(isKeyDoc)
+            sKeyPath = KeyPath(isKeyDoc, "")
             ' This changes the current directory for the whole process, not just for this lookup.
             Directory.SetCurrentDirectory(pathWork)
             sKeyPath &= FKeyName

@@ -327,7 +327,7 @@ Partial Public Class frmOptions
         End If
     End Sub
 
-    Private Sub frmOptions_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmOptions_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ViewDateFiltr()
     End Sub
 

@@ -27,12 +27,14 @@ Partial Public Class frmOptions
 
     End Sub
 
-    Private Sub frmOptions_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmOptions_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         SaveFormSetting(Me, True)
     End Sub
 
-    Private Sub frmOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         RestoreFormSetting(Me, True)
+        FillListSign()
+        ShowKeys(True)
     End Sub
 
     Private Sub cmdKeySignB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdKeySignB.Click

@@ -34,17 +34,17 @@ Partial Public Class frmOptions
     Friend WithEvents chkShowFormInMessage As System.Windows.Forms.CheckBox
 
     ''' <summary>
-    ''' These strings have no initializer, so they are Nothing until assigned. The &amp; operator
-    ''' treats Nothing as an empty string, but calling a member such as Length or Trim on one before
-    ''' it is set throws NullReferenceException.
+    ''' The book of the signers' keys registered at the bank (MAIL\SERTBOOK.id) is read in lines: line 5
+    ''' holds a SERT_BOOK_SECTION per signer, its fields split by SERT_BOOK_SUB_SECTION. New keys wait in
+    ''' boxes named FILE_BOX_KEY (FILE_BOX_SKEY for a signer's) + signature + "." + client id.
     ''' </summary>
-    Private TITLE_SIGN As String
-    Private SERT_BOOK_HEADER As String
-    Private SERT_BOOK_SECTION As String
-    Private SERT_BOOK_SUB_SECTION As String
-    Private PROG_KEY_GENERATE As String
-    Private FILE_BOX_KEY As String
-    Private FILE_BOX_SKEY As String
+    Private TITLE_SIGN As String = Uword(L_PODP) & "и " & L_DOC & "ов"
+    Private SERT_BOOK_HEADER As String = "Книга " & L_REGISTR.ToLower & "ии " & L_KEY & "ей " & L_ECP
+    Private SERT_BOOK_SECTION As String = "[SIGN]"
+    Private SERT_BOOK_SUB_SECTION As String = "|"
+    Private PROG_KEY_GENERATE As String = "ClientGEN.EXE"
+    Private FILE_BOX_KEY As String = "NEWKEY_"
+    Private FILE_BOX_SKEY As String = "NEWSKEY_"
     ''' <summary>
     ''' A Const is substituted into every use at compile time, so changing it requires rebuilding
     ''' every caller in the assembly. Because it is a Long, comparing it with an Integer length
@@ -52,9 +52,7 @@ Partial Public Class frmOptions
     ''' </summary>
     Private Const MAX_FIO As Long = 39
     ''' <summary>
-    ''' This array is declared without bounds, so it is Nothing until an array is assigned, and
-    ''' reading its Length or looping over it before then throws NullReferenceException. After an
-    ''' array is assigned, each element is still Nothing until it is filled.
+    ''' The kinds of requests deleted after some days, set by SetDelDays.
     ''' </summary>
     Private msgDel() As System.Windows.Forms.CheckBox
     ''' <summary>

@@ -718,7 +718,10 @@ Module modKey
                             DelWarning(IIf(isSignKey, 2, 1))
                         End If
                     End If
-                    If (f <> temp) Then SetPathKey(f, isSignKey)
+                    If (f <> temp) Then
+                        SetPathKey(f, isSignKey)
+                        If isSignKey Then opt.sKeyPathDoc = f Else opt.sKeyPath = f
+                    End If
                 Else
                     ' The password message appears only when the private read failed and the key
                     ' reports itself as encrypted.

@@ -362,9 +362,9 @@ Module modZip
                 If hr <> Z_OK Then Exit Do
             Loop While res
 
-            'finlizing decompression
+            'finlizing decompression (zlib 1.2 answers Z_FINISH with Z_BUF_ERROR while more than one buffer remains)
             Do
-                hr = inflate(zz_d, Z_FINISH)
+                hr = inflate(zz_d, Z_NO_FLUSH)
                 s_count = s_count + NextSave2(c_outs, b_out, CInt(s_count), z.avail_out)
                 If hr <> Z_OK Then Exit Do
                 z.avail_out = output_length
