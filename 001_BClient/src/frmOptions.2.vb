@@ -141,9 +141,9 @@ Partial Public Class frmOptions
         Dim ret As clsKey = Nothing
         Dim sKeyPath As String
 
-        ' A path counts as full only if a separator appears after the first character. Otherwise
-        ' the name is joined to the key folder.
-        If FKeyName.IndexOf(Path.DirectorySeparatorChar) > 0 Then
+        ' A path counts as full when it holds a separator (at the start too, as a rooted Unix path
+        ' does). Otherwise the name is joined to the key folder.
+        If FKeyName.IndexOf(Path.DirectorySeparatorChar) >= 0 Then
             sKeyPath = FKeyName
         Else
             sKeyPath = KeyPath(isKeyDoc, "")

@@ -3,7 +3,8 @@
      ClientGEN.EXE <client id> <owner name> [K|B|Snnn] [folder]
    K (default) PUBLIC_K.<id> + PRIVAT_K.<id>, the client's pair; B PUBLIC_B.<id> + PRIVAT_B.<id>,
    the bank's pair for that client; Snnn PUB_Snnn.<id> + PRI_Snnn.<id>, signer nnn's pair. Both
-   files carry the owner text "#<key id> ID=<id>:<owner name>, Дата создания: <today> г." in
+   files carry the owner text "#<key id> ID=<id>:<owner name>, Дата создания: <today> г." (the key id
+   8 decimal digits from the fingerprint: the options compare it with a number) in
    cp866 (the name comes as UTF-8). Files go to the folder, else the current one. Exit code 0 when
    both are written. */
 #include "ClientKey.c"
@@ -51,7 +52,8 @@ int main(int argc, char **argv)
     if (!(k = EVP_PKEY_Q_keygen(NULL, NULL, "RSA", (size_t)1024))) return FAILURE;
     fingerprint(k, fp);
     strftime(date, sizeof date, "%d.%m.%Y", localtime(&t));
-    snprintf(utf, sizeof utf, "#%.8s ID=%d:%s, Дата создания: %s г.", fp, id, argv[2], date);
+    fp[8] = 0;
+    snprintf(utf, sizeof utf, "#%08lu ID=%d:%s, Дата создания: %s г.", strtoul(fp, NULL, 16) % 100000000, id, argv[2], date);
     nin = strlen(utf);
     if (iconv(cv, &in, &nin, &out, &nout) == (size_t)-1) {
         fprintf(stderr, "ClientGEN: owner text too long or not cp866: %s\n", utf);

@@ -9,7 +9,7 @@
    3) the check, hex of the first 16 bytes of SHA-256 over lines 1 and 2.
    Keys, signatures (ending in CRLF, one line of a document's Sign) and ciphertext are Base64 text;
    a key's fingerprint is 32 hex digits of SHA-256 over its public DER (given with a line end,
-   which the callers cut off), its key id the first 8. */
+   which the callers cut off); ClientGEN makes the key id from its first 8. */
 #include <openssl/evp.h>
 #include <openssl/x509.h>
 #include <stdio.h>
