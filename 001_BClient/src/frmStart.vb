@@ -236,7 +236,11 @@ Public Class frmStart
     End Sub
 
     Private Sub mnuMoveBD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuMoveBD.Click
-        If MoveBD() Then Close()
+        ' The base is gone from the data folder, so the exit steps that write to it are skipped.
+        If MoveBD() Then
+            mIsExit = True
+            Close()
+        End If
     End Sub
 
     Private Sub mnuBanks_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuBanks.Click

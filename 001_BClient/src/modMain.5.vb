@@ -645,7 +645,7 @@ Partial Module modMain
             If System.IO.File.Exists(sdir & bdBackName) Then System.IO.File.Delete(sdir & bdBackName)
 
             System.IO.File.Move(pathData & bdName, sdir & bdBackName)
-            System.IO.File.Move(pathData & bdatName, bdName)
+            System.IO.File.Move(pathData & bdatName, pathData & bdName)
 
         Catch ex As Exception
             ok = False
@@ -655,7 +655,7 @@ Partial Module modMain
             ' The connection is reopened whether or not compaction succeeded; the result is True
             ' only if both the compaction and the reconnect succeed.
             db = New clsAccess()
-            CompactBD = ok And db.Connect(bdName)
+            CompactBD = ok And db.Connect(pathData & bdName)
         End Try
 
     End Function

@@ -161,7 +161,7 @@ Partial Module modMain
         If id Then
             Try
                 Task = System.Diagnostics.Process.GetProcessById(id)
-                FindTask = Not Task Is Nothing
+                FindTask = Not Task Is Nothing AndAlso Not Task.HasExited
             Catch exArgument As ArgumentException
             End Try
         End If
