@@ -124,6 +124,12 @@ Public Class clsMessage
         Return False
     End Function
 
+    ''' <summary>
+    ''' Prints (or previews) the message through the pmessage template: its type, then its text with
+    ''' one line for each "}" part.
+    ''' </summary>
     Public Sub PrintDocFR(Optional ByVal isGroup As Boolean = False)
+        Dim rp As New clsReport
+        rp.Print(Name & vbCrLf & Text.Replace("}", vbCrLf), GetStatus(), isGroup)
     End Sub
 End Class
