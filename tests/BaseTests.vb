@@ -69,7 +69,6 @@ Public Class BaseTests
         ab.DefineDynamicModule("BClient.exe", "BClient.exe")
         ab.DefineVersionInfoResource()
         ab.Save("BClient.exe")
-        pathWork = chkPath(pathWork)
         Return isUpdate(True)
     End Function
 

@@ -7,7 +7,7 @@ Public Module TestBase
 
     Public Function OpenBase() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "bct" & Guid.NewGuid.ToString("N")) & "/"
-        pathData = d : pathWork = BinDir
+        pathData = d : pathWork = chkPath(BinDir)
         chkBoxes()
         File.Copy(Path.Combine(BinDir, "Client.mdb"), d & "Client.mdb")
         myFInfo = FileVersionInfo.GetVersionInfo(Path.Combine(BinDir, "BClient.exe"))
