@@ -60,6 +60,7 @@ Partial Class frmStart
         Me.time_post = New System.Windows.Forms.Timer(Me.components)
         Me.time_update = New System.Windows.Forms.Timer(Me.components)
         Me.time_k = New System.Windows.Forms.Timer(Me.components)
+        Me.time_auto = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
         'mnuMain
@@ -182,4 +183,5 @@ Partial Class frmStart
     Friend WithEvents time_post As System.Windows.Forms.Timer
     Friend WithEvents time_update As System.Windows.Forms.Timer
     Friend WithEvents time_k As System.Windows.Forms.Timer
+    Friend WithEvents time_auto As System.Windows.Forms.Timer
 End Class

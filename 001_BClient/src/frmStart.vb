@@ -6,6 +6,7 @@
 Public Class frmStart
     Private mIsExit As Boolean = False
     Private mLoading As Boolean = False
+    Private mInWarning As Boolean = False
 
     ''' <summary>
     ''' Fills the window for the logged-in client; on relogin the lists are read again.
@@ -131,6 +132,16 @@ Public Class frmStart
         tbMain.Items.Insert(i, New ToolStripSeparator)
         SelectFunction(ClientCommonFunctions.funplatd, True)
         isNewMsg()
+        ' Auto mode (/K= /P=): the autopilot starts TIME_START_POST seconds after the window.
+        If flagModeIsAuto Then
+            time_auto.Interval = TIME_START_POST * 1000
+            time_auto.Enabled = True
+        End If
+    End Sub
+
+    Private Sub time_auto_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_auto.Tick
+        time_auto.Enabled = False
+        funcAutoPilot()
     End Sub
 
     Private Sub frmStart_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
@@ -271,6 +282,8 @@ Public Class frmStart
 
     Private Sub mnuAbout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuAbout.Click
         Dim f As New frmAbout
+        f.lbVers.Text = "версия " & Application.ProductVersion
+        f.lbClient.Text = ClientUS.ClientName & vbCrLf & "ИНН " & ClientUS.INN & vbCrLf & "код " & ClientUS.ClientCodePred
         f.ShowDialog()
     End Sub
 
@@ -285,5 +298,11 @@ Public Class frmStart
 
     Private Sub time_k_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_k.Tick
         Keys.chkTimeKeys()
+        ' Warnings the key reading raised (keys not on removable media, key dates apart).
+        If ChkWarning() And Not flagModeIsAuto And Not mInWarning Then
+            mInWarning = True
+            ShowWarning()
+            mInWarning = False
+        End If
     End Sub
 End Class
