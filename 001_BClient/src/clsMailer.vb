@@ -31,7 +31,7 @@ Public Class clsMailer
                 End With
             Else
                 Dim mMAPI As New SendFileTo.MAPI
-                mMAPI.AddAttachment(sFileName)
+                mMAPI.AddAttachment(sFullFileName)
                 mMAPI.AddRecipientTo(sTo)
                 mMAPI.SendMailPopup(sSubj, "")
             End If
