@@ -5,6 +5,7 @@ Imports BClient
 ' Documents passed to a co-signer (820 «Передать на подпись», 830 «Принять на подпись»): the file encrypted with the
 ' client's own keys, its orders read into another base with their signatures, and the mail of clsMailer.Send.
 Public Class CoSignTests
+    Implements IDisposable
     ReadOnly Dir As String = OpenBase()
     ReadOnly KeyDir As String = Dir & "flash/"
 
@@ -15,6 +16,10 @@ Public Class CoSignTests
                 p.WaitForExit()
             End Using
         Next
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        If IfrmStart IsNot Nothing Then KillTimer(3)
     End Sub
 
     ' A base of the client with two signers, as its signers' book leaves it.
@@ -58,35 +63,35 @@ Public Class CoSignTests
 
     <Fact>
     Sub PassedOrderArrivesInAnotherBaseWithItsSignatureAndIsCoSigned()
-        TwoSigners()
-        Dim p As New clsPlatd With {.TDOC = " П", .NPLAT = "17", .DPLAT = Today, .SPLAT = 1500.5D, .Priority = 5, .Nazn = "Оплата по счёту №17", .Docstat = G_STATUS_DOC.GB_D_SAVE}
-        p.a.RSCH = ClientUS.GetRSCH() : p.a.Bank.GetFromDB("045773756", "bic") : p.a.INN = ClientUS.INN : p.a.KPP = ClientUS.KPP : p.a.Name = ClientUS.ClientName
-        p.b.RSCH = "40702810800000000002" : p.b.Bank.GetFromDB("045773756", "bic") : p.b.INN = "5902000008" : p.b.KPP = "590201001" : p.b.Name = "ООО Получатель"
-        Assert.True(clsPlatd.DoSign(p, SignerKey(1)))
-        p.ToDB(False)
-        opt.DocSendDocsToSignPath = Dir
-        Dim c As New colPlatd With {.DateBegin = Today, .DateEnd = Today}
-        c.GetFromDB()
         Using CloseDialogs()
+            TwoSigners()
+            Dim p As New clsPlatd With {.TDOC = " П", .NPLAT = "17", .DPLAT = Today, .SPLAT = 1500.5D, .Priority = 5, .Nazn = "Оплата по счёту №17", .Docstat = G_STATUS_DOC.GB_D_SAVE}
+            p.a.RSCH = ClientUS.GetRSCH() : p.a.Bank.GetFromDB("045773756", "bic") : p.a.INN = ClientUS.INN : p.a.KPP = ClientUS.KPP : p.a.Name = ClientUS.ClientName
+            p.b.RSCH = "40702810800000000002" : p.b.Bank.GetFromDB("045773756", "bic") : p.b.INN = "5902000008" : p.b.KPP = "590201001" : p.b.Name = "ООО Получатель"
+            Assert.True(clsPlatd.DoSign(p, SignerKey(1)))
+            p.ToDB(False)
+            opt.DocSendDocsToSignPath = Dir
+            Dim c As New colPlatd With {.DateBegin = Today, .DateEnd = Today}
+            c.GetFromDB()
             c.Export(New List(Of String) From {"k" & p.IDPlatd}, True)
-        End Using
-        Dim f As String = Dir & "НаПодпись" & Today.ToString("MMdd") & ".000"
-        Assert.DoesNotContain("Получатель", File.ReadAllText(f, Text.Encoding.GetEncoding(1251)))
+            Dim f As String = Dir & "НаПодпись" & Today.ToString("MMdd") & ".000"
+            Assert.DoesNotContain("Получатель", File.ReadAllText(f, Text.Encoding.GetEncoding(1251)))
 
-        ' the co-signer's install: another data folder and base of the same client
-        OpenBase() : TwoSigners()
-        Dim bank As New clsBank
-        bank.GetFromDB("045773756", "bic")
-        Assert.Equal(1, CInt(GetType(colPlatd).GetMethod("ImportFromTXT", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New colPlatd, {f, "", 0, bank, True})))
-        Dim q As clsPlatd = OnlyOrder()
-        Assert.Equal({"17", "Оплата по счёту №17", "40702810800000000002", "ООО Получатель", p.Sign}, {q.NPLAT, q.Nazn, q.b.RSCH, q.b.Name, q.Sign})
-        Assert.Equal(1500.5D, q.SPLAT)
-        Assert.Equal(G_STATUS_DOC.GB_D_SAVE, q.Docstat)
-        Assert.True(Verifies(q, 1))
-        ' frmSign offers the co-signer alone
-        Assert.True(clsPlatd.DoSign(q, clsKeysCollection.GetKeys4AddSign(q.Sign).Single))
-        Assert.True(Verifies(q, 1) And Verifies(q, 2))
-        Assert.Equal(G_STATUS_DOC.GB_D_SIGN, q.Docstat)
+            ' the co-signer's install: another data folder and base of the same client
+            OpenBase() : TwoSigners()
+            Dim bank As New clsBank
+            bank.GetFromDB("045773756", "bic")
+            Assert.Equal(1, CInt(GetType(colPlatd).GetMethod("ImportFromTXT", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New colPlatd, {f, "", 0, bank, True})))
+            Dim q As clsPlatd = OnlyOrder()
+            Assert.Equal({"17", "Оплата по счёту №17", "40702810800000000002", "ООО Получатель", p.Sign}, {q.NPLAT, q.Nazn, q.b.RSCH, q.b.Name, q.Sign})
+            Assert.Equal(1500.5D, q.SPLAT)
+            Assert.Equal(G_STATUS_DOC.GB_D_SAVE, q.Docstat)
+            Assert.True(Verifies(q, 1))
+            ' frmSign offers the co-signer alone
+            Assert.True(clsPlatd.DoSign(q, clsKeysCollection.GetKeys4AddSign(q.Sign).Single))
+            Assert.True(Verifies(q, 1) And Verifies(q, 2))
+            Assert.Equal(G_STATUS_DOC.GB_D_SIGN, q.Docstat)
+        End Using
     End Sub
 
     ' The mail stand-in gets the file clsMailer wrote into the folder for documents to sign, not a bare name.

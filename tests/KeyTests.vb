@@ -25,6 +25,8 @@ Public Class KeyTests
 
     Sub Dispose() Implements IDisposable.Dispose
         Closer.Dispose()
+        ' the key timer the read keys started on the main window (its warnings would stop later tests)
+        If IfrmStart IsNot Nothing Then KillTimer(3)
     End Sub
 
     Shared Function MakeKeys() As String

@@ -21,6 +21,8 @@ Public Class SignTests
 
     Sub Dispose() Implements IDisposable.Dispose
         Answers.Dispose()
+        ' the key timer the read keys started on the main window (its warnings would stop later tests)
+        If IfrmStart IsNot Nothing Then KillTimer(3)
     End Sub
 
     ' The owner's name is typed, lists and the offered key are accepted, message boxes closed.
