@@ -57,6 +57,9 @@ Public Class SignTests
         Dim p As New clsPlatd With {.TDOC = "П", .NPLAT = n, .DPLAT = Today, .SPLAT = 1500.5D, .Nazn = "Оплата по счёту №" & n, .Docstat = G_STATUS_DOC.GB_D_SAVE}
         p.a.RSCH = ClientUS.GetRSCH() : p.a.Bank.BIC = "045773756" : p.a.INN = ClientUS.INN : p.a.Name = ClientUS.ClientName
         p.b.RSCH = "40702810900000000002" : p.b.Bank.BIC = "045773756" : p.b.INN = "5902000000" : p.b.Name = "ООО Получатель"
+        ' ToDB finds the row it inserted by a key made from the time to the millisecond: orders are
+        ' not saved within the same few milliseconds, as a user saves them.
+        Threading.Thread.Sleep(40)
         p.ToDB(False)
         Return p
     End Function
