@@ -3,6 +3,7 @@ Imports BClient
 ' Message files to and from the bank (clsMessage.ToFile/FromFile), the requests and INMessage, with keys
 ' from ClientGEN.EXE for the demo client (id 1): its pair and the bank's pair for it.
 Public Class MessageTests
+    Implements IDisposable
     ReadOnly Dir As String = OpenBase()
     Shared ReadOnly KeyDir As String = MakeKeys()
     ReadOnly Bank As clsKey
@@ -12,6 +13,10 @@ Public Class MessageTests
         Zlib_Initialize()
         IfrmStart = New frmStart
         Bank = BankKey(KeyDir, 1)
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        KillTimer(3) ' the key timer that reading keys starts (its warnings would stop later tests)
     End Sub
 
     Shared Function MakeKeys() As String
