@@ -9,7 +9,7 @@ Public Class MessageTests
     ReadOnly Bank As clsKey
 
     Sub New()
-        opt.sKeyPath = KeyDir : opt.ShowFormInMessage = False : opt.StartNowForNewMessage = False
+        opt.sKeyPath = KeyDir : opt.ShowFormInMessage = False
         Zlib_Initialize()
         IfrmStart = New frmStart
         Bank = BankKey(KeyDir, 1)
