@@ -5,12 +5,13 @@ Imports BClient
 Public Module TestBase
     Public ReadOnly BinDir As String = AppDomain.CurrentDomain.BaseDirectory
 
-    Public Function OpenBase() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "bct" & Guid.NewGuid.ToString("N")) & "/"
+    Public Function OpenBase(Optional ByVal d As String = Nothing) As String
+        If d Is Nothing Then d = Path.Combine(Path.GetTempPath(), "bct" & Guid.NewGuid.ToString("N")) & "/"
         pathData = d : pathWork = chkPath(BinDir)
         chkBoxes()
         File.Copy(Path.Combine(BinDir, "Client.mdb"), d & "Client.mdb")
         myFInfo = FileVersionInfo.GetVersionInfo(Path.Combine(BinDir, "BClient.exe"))
+        Zlib_Initialize()
         db = New clsAccess
         Assert.True(db.Connect(d & "Client.mdb") And db.CheckTables())
         ClientUS = New clsClient

@@ -64,6 +64,24 @@ Public Class frmStart
         End If
     End Sub
 
+    ''' <summary>
+    ''' The window closes from the message loop, after its caller: under Mono an Application.DoEvents
+    ''' right after the main form has closed (TimeDog, after IsEndDataExchange in auto mode) takes the
+    ''' message that ends Application.Run.
+    ''' </summary>
+    Public Shadows Sub Close()
+        Dim t As New Timer With {.Interval = 1}
+        AddHandler t.Tick, Sub(s As Object, e As EventArgs)
+                               t.Dispose()
+                               CloseNow()
+                           End Sub
+        t.Start()
+    End Sub
+
+    Private Sub CloseNow()
+        MyBase.Close()
+    End Sub
+
     Public Sub RefreshFltr()
         RefreshList(-1, False)
     End Sub
@@ -289,7 +307,7 @@ Public Class frmStart
 
     Private Sub time_post_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_post.Tick
         TimeDog()
-        CheckMailBox(StBar)
+        If Not IsDisposed Then CheckMailBox(StBar)
     End Sub
 
     Private Sub time_update_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_update.Tick
