@@ -27,11 +27,11 @@ Public Class colBank
     End Property
 
     ''' <summary>
-    ''' Reads the banks whose BIC starts with sbic (all with ""), ordered by BIC.
+    ''' Reads the banks whose BIC starts with sbic (all with "").
     ''' </summary>
     Public Function GetFromDB(ByVal sbic As String) As Boolean
         Dictionary.Clear()
-        Dim rs As DbDataReader = db.dbSelect("select * from bank order by bankbic", True)
+        Dim rs As DbDataReader = db.dbSelect("select * from bank", True)
         While rs.Read()
             Dim b As New clsBank
             If b.FromFields(rs) AndAlso b.BIC.StartsWith(sbic) Then Add("k" & b.IDBank, b)

@@ -75,6 +75,12 @@ Partial Class frmStart
         '
         'tbMain
         '
+        Me.btnCreate.Tag = CMD_CREATE
+        Me.btnDelete.Tag = CMD_DELETE
+        Me.btnPrint.Tag = CMD_PRINT
+        Me.btnImport.Tag = CMD_IMPORT
+        Me.btnExport.Tag = CMD_EXPORT
+        Me.btnPrepare.Tag = CMD_PREPARE
         Me.btnDelete.Image = Global.BClient.My.Resources.Resources.DeleteHS
         Me.btnExit.Image = Global.BClient.My.Resources.Resources.b_exit_24c
         Me.tbMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnCreate, Me.btnDelete, Me.btnPrint, New System.Windows.Forms.ToolStripSeparator(), Me.btnImport, Me.btnExport, Me.btnPrepare, Me.btnFilter, New System.Windows.Forms.ToolStripSeparator(), Me.btnSeans, Me.btnExit})

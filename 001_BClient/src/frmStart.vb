@@ -208,23 +208,9 @@ Public Class frmStart
         RefreshFltr()
     End Sub
 
-    Private Sub btnCreate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCreate.Click
-        DoCommand(CMD_CREATE)
-    End Sub
-    Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDelete.Click
-        DoCommand(CMD_DELETE)
-    End Sub
-    Private Sub btnPrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrint.Click
-        DoCommand(CMD_PRINT)
-    End Sub
-    Private Sub btnImport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnImport.Click
-        DoCommand(CMD_IMPORT)
-    End Sub
-    Private Sub btnExport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnExport.Click
-        DoCommand(CMD_EXPORT)
-    End Sub
-    Private Sub btnPrepare_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrepare.Click
-        DoCommand(CMD_PREPARE)
+    ' The toolbar's command buttons carry their command in Tag.
+    Private Sub btnCommand_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCreate.Click, btnDelete.Click, btnPrint.Click, btnImport.Click, btnExport.Click, btnPrepare.Click
+        DoCommand(CShort(CType(sender, ToolStripItem).Tag))
     End Sub
 
     Private Sub btnFilter_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnFilter.Click
@@ -307,7 +293,7 @@ Public Class frmStart
 
     Private Sub time_post_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_post.Tick
         TimeDog()
-        If Not IsDisposed Then CheckMailBox(StBar)
+        CheckMailBox(StBar)
     End Sub
 
     Private Sub time_update_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles time_update.Tick
