@@ -14,7 +14,7 @@ Public Class AutoModeTests
         OpenBase(Root & "/DorveLix.Net/")
         Directory.CreateDirectory(Keys) : Directory.CreateDirectory(Inbox) : Directory.CreateDirectory(Root & "/outbox")
         For Each kind In {"K", "B"}
-            Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), ClientUS.idClient & " ""Иванов И.И."" " & kind & " " & Keys) With {.UseShellExecute = False}).WaitForExit()
+            ClientGen(ClientUS.idClient, "Иванов И.И.", kind, Keys)
         Next
         Listener.Start()
         Dim t As New Threading.Thread(Sub() BankServer.BankServer.Serve(Listener, Inbox, Root & "/outbox/", -1)) With {.IsBackground = True}

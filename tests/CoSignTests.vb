@@ -12,9 +12,7 @@ Public Class CoSignTests
     Sub New()
         Directory.CreateDirectory(KeyDir)
         For Each kind As String In {"K", "B", "S001", "S002"}
-            Using p = Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), ClientUS.idClient & " ""Сидоров Сидор " & kind & """ " & kind & " " & KeyDir) With {.UseShellExecute = False})
-                p.WaitForExit()
-            End Using
+            ClientGen(ClientUS.idClient, "Сидоров Сидор " & kind, kind, KeyDir)
         Next
     End Sub
 

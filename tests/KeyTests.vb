@@ -32,13 +32,8 @@ Public Class KeyTests
     Shared Function MakeKeys() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "keytests" & Process.GetCurrentProcess.Id) & "/"
         Directory.CreateDirectory(d)
-        For Each args As String In {"7 ""Иванов Иван Иванович"" K", "7 ""АКБ Банк"" B"}
-            Dim p As New Process
-            p.StartInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ClientGEN.EXE")
-            p.StartInfo.Arguments = args & " " & d
-            p.StartInfo.UseShellExecute = False
-            p.Start() : p.WaitForExit()
-        Next
+        ClientGen(7, "Иванов Иван Иванович", "K", d)
+        ClientGen(7, "АКБ Банк", "B", d)
         Return d
     End Function
 

@@ -22,9 +22,8 @@ Public Class MessageTests
     Shared Function MakeKeys() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "msgkeys" & Process.GetCurrentProcess.Id) & "/"
         Directory.CreateDirectory(d)
-        For Each args As String In {"1 ""Иванов Иван Иванович"" K", "1 ""АКБ Банк"" B"}
-            Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), args & " " & d) With {.UseShellExecute = False}).WaitForExit()
-        Next
+        ClientGen(1, "Иванов Иван Иванович", "K", d)
+        ClientGen(1, "АКБ Банк", "B", d)
         Return d
     End Function
 
@@ -83,7 +82,7 @@ Public Class MessageTests
         ' Signed with another bank key pair, and the two files that go to MAIL unread.
         Dim other As String = Dir & "other/"
         Directory.CreateDirectory(other)
-        Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), "1 ""Чужой"" B " & other) With {.UseShellExecute = False}).WaitForExit()
+        ClientGen(1, "Чужой", "B", other)
         File.Copy(KeyDir & "PUBLIC_K.1", other & "PUBLIC_K.1")
         Assert.True(ToClient(BankKey(other, 1), "Т", 0, "1|}ПОДДЕЛКА}x", inbox, "X.1"))
         File.Copy(KeyDir & "PUBLIC_B.1", inbox & "PUBLIC_B.1")

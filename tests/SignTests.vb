@@ -48,9 +48,7 @@ Public Class SignTests
 
     ' A key pair by ClientGEN.EXE on the key media: K the client's, B the bank's, Snnn a signer's.
     Sub Gen(kind As String, Optional id As Integer = 0)
-        Using p = Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), If(id > 0, id, ClientUS.idClient) & " """ & Owner & """ " & kind & " " & KeyDir) With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
+        ClientGen(If(id > 0, id, ClientUS.idClient), Owner, kind, KeyDir)
     End Sub
 
     Function NewOrder(n As String) As clsPlatd

@@ -21,6 +21,13 @@ Public Module TestBase
         Return d
     End Function
 
+    ' A key pair made by ClientGEN.EXE in folder: kind K the client's, B the bank's for that client, Snnn a signer's.
+    Public Sub ClientGen(ByVal idClient As Integer, ByVal owner As String, ByVal kind As String, ByVal folder As String)
+        Using p = Process.Start(New ProcessStartInfo(Path.Combine(BinDir, "ClientGEN.EXE"), idClient & " """ & owner & """ " & kind & " " & folder) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+    End Sub
+
     ' Closes the program's dialogs and message boxes while a test runs, so a failure cannot hang it.
     Public Function CloseDialogs(Optional ByVal ms As Integer = 1500) As IDisposable
         Return New Threading.Timer(
