@@ -15,7 +15,7 @@ Public Class KeyTests
             Catch
             End Try
         End Sub, Nothing, 2000, 2000)
-    Shared ReadOnly Dir As String = MakeKeys()
+    Shared ReadOnly Dir As String = ClientAndBankKeys(7)
     Shared ReadOnly Win As Encoding = Encoding.GetEncoding(1251)
     Const Text As String = "Платёж №5 за товар, НДС не облагается"
 
@@ -28,14 +28,6 @@ Public Class KeyTests
         ' the key timer the read keys started on the main window (its warnings would stop later tests)
         If IfrmStart IsNot Nothing Then KillTimer(3)
     End Sub
-
-    Shared Function MakeKeys() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "keytests" & Process.GetCurrentProcess.Id) & "/"
-        Directory.CreateDirectory(d)
-        ClientGen(7, "Иванов Иван Иванович", "K", d)
-        ClientGen(7, "АКБ Банк", "B", d)
-        Return d
-    End Function
 
     ' The bank's side: its private key and the client's public key.
     Shared Function BankKey() As clsKey

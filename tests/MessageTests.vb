@@ -5,7 +5,7 @@ Imports BClient
 Public Class MessageTests
     Implements IDisposable
     ReadOnly Dir As String = OpenBase()
-    Shared ReadOnly KeyDir As String = MakeKeys()
+    Shared ReadOnly KeyDir As String = ClientAndBankKeys(1)
     ReadOnly Bank As clsKey
 
     Sub New()
@@ -18,14 +18,6 @@ Public Class MessageTests
     Sub Dispose() Implements IDisposable.Dispose
         KillTimer(3) ' the key timer that reading keys starts (its warnings would stop later tests)
     End Sub
-
-    Shared Function MakeKeys() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "msgkeys" & Process.GetCurrentProcess.Id) & "/"
-        Directory.CreateDirectory(d)
-        ClientGen(1, "Иванов Иван Иванович", "K", d)
-        ClientGen(1, "АКБ Банк", "B", d)
-        Return d
-    End Function
 
     Private Function Rows(ByVal sql As String) As List(Of String)
         Dim r As New List(Of String), rs = db.dbSelect(sql, True)

@@ -28,6 +28,15 @@ Public Module TestBase
         End Using
     End Sub
 
+    ' The pair of client idClient and the bank's pair for it, in their own folder.
+    Public Function ClientAndBankKeys(ByVal idClient As Integer) As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "keys" & idClient & "_" & Process.GetCurrentProcess.Id) & "/"
+        Directory.CreateDirectory(d)
+        ClientGen(idClient, "Иванов Иван Иванович", "K", d)
+        ClientGen(idClient, "АКБ Банк", "B", d)
+        Return d
+    End Function
+
     ' Closes the program's dialogs and message boxes while a test runs, so a failure cannot hang it.
     Public Function CloseDialogs(Optional ByVal ms As Integer = 1500) As IDisposable
         Return New Threading.Timer(

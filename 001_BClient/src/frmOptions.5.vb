@@ -66,13 +66,8 @@ Partial Public Class frmOptions
     ''' Lists the boxes of new client keys (FILE_BOX_KEY + signature + "." + client id) found in sKeyPath.
     ''' </summary>
     Private Sub fillBoxes(ByVal sKeyPath As String)
-        listBoxKeys.Items.Clear()
         listBoxKeys.Tag = sKeyPath
-        If sKeyPath.Length > 0 AndAlso Directory.Exists(sKeyPath) Then
-            For Each s As String In Directory.GetFiles(sKeyPath, FILE_BOX_KEY & "*." & ClientUS.idClient)
-                listBoxKeys.Items.Add(SignConvert(Path.GetFileNameWithoutExtension(s).Substring(FILE_BOX_KEY.Length)))
-            Next
-        End If
+        ListBoxes(listBoxKeys, sKeyPath, FILE_BOX_KEY)
         ShowBoxPanel(listBoxKeys.Items.Count > 0)
     End Sub
 
@@ -80,14 +75,19 @@ Partial Public Class frmOptions
     ''' Lists the boxes of the signers' new keys, kept where ShowKeys puts them: the signers' key folder, else sPath.
     ''' </summary>
     Private Sub findDocBoxes(ByVal sPath As String)
-        sPath = KeyPath(True, sPath)
-        listBoxKeysDoc.Items.Clear()
-        If Directory.Exists(sPath) Then
-            For Each s As String In Directory.GetFiles(sPath, FILE_BOX_SKEY & "*." & ClientUS.idClient)
-                listBoxKeysDoc.Items.Add(SignConvert(Path.GetFileNameWithoutExtension(s).Substring(FILE_BOX_SKEY.Length)))
-            Next
-        End If
+        ListBoxes(listBoxKeysDoc, KeyPath(True, sPath), FILE_BOX_SKEY)
         ShowDocBoxPanel(listBoxKeysDoc.Items.Count > 0)
+    End Sub
+
+    ''' <summary>
+    ''' Fills lb with the signatures of the boxes (sPrefix + signature + "." + client id) in sPath.
+    ''' </summary>
+    Private Sub ListBoxes(ByVal lb As ListBox, ByVal sPath As String, ByVal sPrefix As String)
+        lb.Items.Clear()
+        If sPath.Length = 0 OrElse Not Directory.Exists(sPath) Then Exit Sub
+        For Each s As String In Directory.GetFiles(sPath, sPrefix & "*." & ClientUS.idClient)
+            lb.Items.Add(SignConvert(Path.GetFileNameWithoutExtension(s).Substring(sPrefix.Length)))
+        Next
     End Sub
 
     ''' <summary>
