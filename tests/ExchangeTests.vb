@@ -87,8 +87,8 @@ Public Class ExchangeTests
 
     <Fact>
     Sub ExchangeSendsOutAndFetchesIn()
-        Dim up = Enumerable.Range(0, 256).Select(Function(i) CByte(i)).ToArray()
-        Dim down(3000000) As Byte ' its transfer outlasts the client's 10-second answer timeout
+        Dim up(3000000) As Byte, down(3000000) As Byte ' each transfer outlasts the client's 10-second answer timer
+        Call New Random(3).NextBytes(up)
         Call New Random(1).NextBytes(down)
         File.WriteAllBytes(data & "OUT/pay.dat", up)
         File.WriteAllBytes(outbox & "st.dat", down)
@@ -97,7 +97,7 @@ Public Class ExchangeTests
         Assert.Equal(down, File.ReadAllBytes(data & "IN/st.dat"))
         Assert.Empty(Directory.GetFiles(data & "OUT"))
         Assert.Empty(Directory.GetFiles(outbox))
-        Assert.Contains("Передан файл pay.dat (256 байт)", res)
+        Assert.Contains("Передан файл pay.dat (3000001 байт)", res)
         Assert.Contains("Принят файл - st.dat, 3000001 байт", res)
         Assert.False(File.Exists(data & "Job.xml.run"))
     End Sub

@@ -674,9 +674,11 @@ Public Class clsClntPlus
         ElseIf len_data > 0 Then
             phase_Sender = 3
             SendBlockData(False)
+            StartTime(10)
         Else
             phase_Sender = 5
             SendBlockData(True)
+            StartTime(10)
         End If
 
     End Function
@@ -810,6 +812,7 @@ Public Class clsClntPlus
                         Else
                             SendNAK()
                         End If
+                        StartTime(10)
                     Case 56
                         If phaseReceive = 4 Then
                             ' The server refused the position, so any partial copy is deleted and
