@@ -56,8 +56,9 @@ Public Class ExchangeTests
     End Function
 
     ' Writes Job.xml as BClient does (none for port 0) and runs ClientPlus's window until it closes by
-    ' itself, answering its message boxes; returns the Result of Job.xml.end.
-    Private Function Run(Optional port As Integer = 0, Optional count As Short = 1) As String
+    ' itself, answering its message boxes, or (with inst) ClientPlus.exe from that install folder as BClient starts
+    ' it; returns the Result of Job.xml.end (of the copy it may have restarted).
+    Private Function Run(Optional port As Integer = 0, Optional count As Short = 1, Optional inst As String = Nothing) As String
         Dim x As New XmlSerializer(GetType(ClientPlus.clsJob))
         If port > 0 Then
             Using s = File.Create(data & "Job.xml")
@@ -78,11 +79,23 @@ Public Class ExchangeTests
                                 w.Dispose()
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
-        t.Start()
-        t.Join()
-        Using s = File.OpenRead(data & "Job.xml.end")
-            Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
-        End Using
+        If inst Is Nothing Then
+            t.Start()
+            t.Join()
+        Else
+            Using p = Process.Start(New ProcessStartInfo("mono", """" & inst & "ClientPlus.exe"" /V=1.0") With {.UseShellExecute = False, .WorkingDirectory = data})
+                If Not p.WaitForExit(60000) Then p.Kill()
+            End Using
+        End If
+        For i = 1 To 300
+            Try
+                Using s = File.OpenRead(data & "Job.xml.end")
+                    Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
+                End Using
+            Catch ex As Exception When i < 300
+                Thread.Sleep(100)
+            End Try
+        Next
     End Function
 
     <Fact>
@@ -144,5 +157,37 @@ Public Class ExchangeTests
     Sub IPCountSessions()
         Dim res = Run(Server(), 3)
         Assert.Equal(3, Split(res, "Соединение с банком").Length - 1)
+    End Sub
+
+    ' ClientPlus.exe with another product version (major and minor part) and maker in its version resource.
+    Private Shared Function Build(exe As Byte(), version As Integer, maker As String) As Byte()
+        Dim b = CType(exe.Clone(), Byte()), l1 = Text.Encoding.GetEncoding(28591), t = l1.GetString(b)
+        BitConverter.GetBytes(version).CopyTo(b, t.IndexOf(l1.GetString({&HBD, &H4, &HEF, &HFE}), StringComparison.Ordinal) + 16)
+        Text.Encoding.Unicode.GetBytes(maker).CopyTo(b, t.LastIndexOf(l1.GetString(Text.Encoding.Unicode.GetBytes("Пермь")), StringComparison.Ordinal))
+        Return b
+    End Function
+
+    ' ClientPlus.exe from a copy of the install folder: a newer build of the same maker in MAIL replaces it at its
+    ' start (the old one to BACKUP) and the restarted copy runs the exchange; a foreign maker's or an older one stays.
+    <Fact>
+    Sub NewerBuildInMailIsSwappedInAtStart()
+        Dim inst = root & "/inst/", bin = Path.Combine(BinDir, "../../../../bin/"), port = Server()
+        Directory.CreateDirectory(inst)
+        For Each f In Directory.GetFiles(bin, "ClientPlus.exe*").Concat(Directory.GetFiles(bin, "System.*.dll"))
+            File.Copy(f, inst & Path.GetFileName(f))
+        Next
+        Dim exe = File.ReadAllBytes(inst & "ClientPlus.exe")
+        For Each other In {Build(exe, &H10001, "Тверь"), Build(exe, 9, "Пермь")}
+            File.WriteAllBytes(data & "MAIL/ClientPlus.exe", other)
+            Assert.Contains("Соединение с банком", Run(port, inst:=inst))
+            Assert.Equal(exe, File.ReadAllBytes(inst & "ClientPlus.exe"))
+            Assert.True(File.Exists(data & "MAIL/ClientPlus.exe"))
+        Next
+        Dim newer = Build(exe, &H10001, "Пермь")
+        File.WriteAllBytes(data & "MAIL/ClientPlus.exe", newer)
+        Assert.Contains("Соединение с банком", Run(port, inst:=inst))
+        Assert.Equal(newer, File.ReadAllBytes(inst & "ClientPlus.exe"))
+        Assert.Equal(exe, File.ReadAllBytes(data & "BACKUP/ClientPlus.1_0_0_0"))
+        Assert.False(File.Exists(data & "MAIL/ClientPlus.exe"))
     End Sub
 End Class
