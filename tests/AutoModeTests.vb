@@ -32,6 +32,8 @@ Public Class AutoModeTests
 
     Sub Dispose() Implements IDisposable.Dispose
         Listener.Stop()
+        ' the key timer that reading the bank's files starts on the main window (its warnings would stop later tests)
+        If IfrmStart IsNot Nothing Then KillTimer(3)
     End Sub
 
     ' Runs BClient.exe until it ends by itself without an error (False when it is still running after the time
