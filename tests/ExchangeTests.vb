@@ -65,6 +65,20 @@ Public Class ExchangeTests
                 x.Serialize(s, New ClientPlus.clsJob With {.idClient = 7, .IPAddress = "127.0.0.1", .IPPort = port, .IPCount = count, .IPTimeOut = 1})
             End Using
         End If
+        If inst IsNot Nothing Then
+            Using p = Process.Start(New ProcessStartInfo("mono", """" & inst & "ClientPlus.exe"" /V=1.0") With {.UseShellExecute = False, .WorkingDirectory = data})
+                If Not p.WaitForExit(60000) Then p.Kill()
+            End Using
+            For i = 1 To 300 ' a copy it restarted writes Job.xml.end after the first has ended
+                Try
+                    Using s = File.OpenRead(data & "Job.xml.end")
+                        Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
+                    End Using
+                Catch ex As Exception When i < 300
+                    Thread.Sleep(100)
+                End Try
+            Next
+        End If
         Dim t As New Thread(Sub()
                                 Dim f As New ClientPlus.frmMain, w As New Windows.Forms.Timer With {.Interval = 200}, n = 0
                                 AddHandler w.Tick, Sub()
@@ -79,23 +93,11 @@ Public Class ExchangeTests
                                 w.Dispose()
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
-        If inst Is Nothing Then
-            t.Start()
-            t.Join()
-        Else
-            Using p = Process.Start(New ProcessStartInfo("mono", """" & inst & "ClientPlus.exe"" /V=1.0") With {.UseShellExecute = False, .WorkingDirectory = data})
-                If Not p.WaitForExit(60000) Then p.Kill()
-            End Using
-        End If
-        For i = 1 To 300
-            Try
-                Using s = File.OpenRead(data & "Job.xml.end")
-                    Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
-                End Using
-            Catch ex As Exception When i < 300
-                Thread.Sleep(100)
-            End Try
-        Next
+        t.Start()
+        t.Join()
+        Using s = File.OpenRead(data & "Job.xml.end")
+            Return CType(x.Deserialize(s), ClientPlus.clsJob).Result
+        End Using
     End Function
 
     <Fact>
