@@ -73,6 +73,9 @@ Public Class ReportTests
         For Each part In {"Дата: " & d0.ToShortDateString, "Оплата услуг связи", "Возврат аванса", "Исходящий остаток ПАССИВ на " & d0.ToShortDateString}
             Assert.Contains(part, s)
         Next
+        ' A bank order whose purpose is plain text, not parts split by "¦", shows that text.
+        Assert.True(db.dbExec("update platd set tdoc='ОБ' where nplat='91'"))
+        Assert.Contains("Возврат аванса", Shown(Sub() c.Preview4(sch)))
     End Sub
 
     <Fact>

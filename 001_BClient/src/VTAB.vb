@@ -92,9 +92,10 @@ Public Class VTAB
                 Me.OP = GetdbTextContent(.TDOC)
                 If .TDOC = "ОБ" Then
                     ' For "ОБ" the purpose is the third part split on "¦", not "|". It needs at
-                    ' least three non-empty parts, and with a limit of 3 the third part keeps any
-                    ' further "¦".
-                    NAZN = .Nazn.Split("¦", 3, StringSplitOptions.RemoveEmptyEntries)(2)
+                    ' least three non-empty parts, else the whole text is used, and with a limit
+                    ' of 3 the third part keeps any further "¦".
+                    Dim parts As String() = .Nazn.Split("¦", 3, StringSplitOptions.RemoveEmptyEntries)
+                    NAZN = If(parts.Length > 2, parts(2), "")
                     If NAZN.Length = 0 Then NAZN = .Nazn
                 Else
                     NAZN = .Nazn
