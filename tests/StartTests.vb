@@ -24,6 +24,20 @@ Public Class StartTests
         Assert.Equal("40702810800000001001", ClientUS.GetRSCH())
     End Sub
 
+    ' A base from an older version, whose platd lacks a column, gets it added at the next start and keeps its order.
+    <Fact>
+    Sub AnOlderPlatdTableKeepsItsOrder()
+        Dim d As New Dictionary(Of String, Object) From {{"idcln", 1}, {"tdoc", "П"}, {"nplat", "5"}, {"rscha", "40702810800000001001"}, {"dplat", Date.Today}, {"splat", 12.5D}}
+        Assert.True(db.dbAddNew("platd", d))
+        Assert.True(db.dbExec("ALTER TABLE platd DROP COLUMN hash"))
+        Assert.True(db.CheckTables())
+        Dim rs = db.dbSelect("select nplat, hash from platd")
+        Assert.True(rs.Read())
+        Assert.Equal("5", rs(0).ToString)
+        Assert.False(rs.Read())
+        rs.Close()
+    End Sub
+
     <Fact>
     Sub EventsAreWrittenAndTheLogHidesWhatTheOptionsFilter()
         CFunctions = New colFunction

@@ -219,7 +219,7 @@ Public Class clsAccess
     ''' result, and False when the source is empty.
     ''' </summary>
     Public Function AppendNew(ByRef dbFrom As clsAccess, ByRef TableName As String) As Boolean
-        Dim reader As System.Data.Common.DbDataReader
+        Dim reader As System.Data.Common.DbDataReader = Nothing
         Dim i As Int32, sField As String = ""
         Dim dic As Dictionary(Of String, Object)
         Dim val As Object
@@ -244,6 +244,7 @@ Public Class clsAccess
             ' occurred.
             m_last_error = System.Reflection.MethodInfo.GetCurrentMethod.ToString & vbCrLf & ex.Message & vbCrLf & "[" & TableName & "." & sField & "]"
             MessageBox.Show(m_last_error, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If reader IsNot Nothing Then reader.Close()
         End Try
     End Function
     Public Function ResetTableCOLUMNS(ByRef serror As String) As Boolean
@@ -273,7 +274,7 @@ Public Class clsAccess
     Public Function getConnectString(ByVal DBname As String) As String
         Dim s As String = ""
         If USE_ACE_ELSE_JET Then
-            s = "Microsoft Office 12.0 Access Database Engine OLE DB Provider;User ID=Admin;Data Source=" & DBname & _
+            s = "Provider=Microsoft Office 12.0 Access Database Engine OLE DB Provider;User ID=Admin;Data Source=" & DBname & _
                 ";Mode=Share Deny None;Extended Properties=""""" & _
                 ";Persist Security Info=False;Jet OLEDB:System database="""";Jet OLEDB:Registry Path="""";Jet OLEDB:Database Password="""";" & _
                 "Jet OLEDB:Engine Type=5;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Global Bulk Transactions=1;" & _
@@ -579,7 +580,9 @@ Public Class clsAccess
         ' Seeds the defaults when there are no cmd 0 rows. AddContextCOLUMNS then inserts all
         ' groups, including cmd 1 to 3 rows that may already exist.
         reader = db.dbSelect("select * from columns where cmd=0")
-        If Not reader.HasRows Then
+        Dim bHasRows As Boolean = reader.HasRows
+        reader.Close()
+        If Not bHasRows Then
             Return (AddContextCOLUMNS(m_ColumnNames, serror) > 0)
         End If
         Return True
@@ -723,10 +726,10 @@ Public Class clsAccess
             chked_cols = True
         End If
         If chked_cols Then
-            ' With two or more rows only the missing columns are added. With zero or one row the
-            ' table is dropped and recreated from tabfields, so a single existing row is lost.
-            ' getCountRows also returns 0 when the count query fails, which takes the drop path.
-            If getCountRows(sTabCreateText) > 1 Then
+            ' Unless the table is empty only the missing columns are added. An empty table is
+            ' dropped and recreated from tabfields.
+            ' getCountRows returns -1 when the count query fails, which keeps the table.
+            If getCountRows(sTabCreateText) <> 0 Then
                 Dim arnames() As String = {}, arTypes() As String = {}
                 ' ReDim gives Count + 1 slots, so the last entry of each array stays Nothing.
                 ' AddFields skips empty names, so that slot adds no column.
@@ -775,7 +778,7 @@ Public Class clsAccess
         End Try
     End Function
     Private Function getCountRows(ByVal tabname As String) As Long
-        Dim ri As Long = 0
+        Dim ri As Long = -1
         Try
             Dim reader As System.Data.Common.DbDataReader
             Dim s As String
@@ -790,7 +793,7 @@ Public Class clsAccess
             m_last_error = System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & ex.Message
             hiddenTx &= "DB[getCountRows]=" & m_last_error & vbCrLf
         Finally
-            ' Set in Finally, so an error or an empty result gives 0.
+            ' Set in Finally, so an error or an empty result gives -1.
             getCountRows = ri
         End Try
 
