@@ -130,9 +130,9 @@ Public Class clsClient
             If R.HasRows Then
                 R.Read()
                 sql = R(0).ToString
-                R.Close()
                 GetNNSCHDB = sql
             End If
+            R.Close()
 
         Catch ex As Exception
             MessageBox.Show(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -309,6 +309,7 @@ Public Class clsClient
 
         Next
 
+        If iX > 0 Then ReDim Preserve slist(iX - 1)
         Return iX
 
     End Function
@@ -406,14 +407,14 @@ Public Class clsClient
             fld = db.dbSelect("select count(*) from " & mTabName & sWhere, True)
             If fld.HasRows Then
                 fld.Read()
-                If Integer.Parse(fld(0).ToString, Globalization.NumberStyles.Integer) <> 1 Then Exit Function
+                If Integer.Parse(fld(0).ToString, Globalization.NumberStyles.Integer) <> 1 Then fld.Close() : Exit Function
                 F = New Dictionary(Of String, Object)
                 F.Add("clnname", Left$(Me.ClientName, lnName))
 
                 SaveNameClient = db.dbUpdate(mTabName, F, sWhere)
             End If
             fld.Close()
-            GenerateEvent("н.НЗВ", "Обновлено наименование " & Uword(L_CLIENT) & "а")
+            If SaveNameClient Then GenerateEvent("н.НЗВ", "Обновлено наименование " & Uword(L_CLIENT) & "а")
         Catch ex As Exception
             MSGError(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & ex.Message, "", True)
         End Try
@@ -456,6 +457,7 @@ Public Class clsClient
             Integer.TryParse(fld.Item("idcln"), GetClientID4RSCH)
 
         End If
+        fld.Close()
     End Function
 
     ''' <summary>
@@ -538,7 +540,7 @@ Public Class clsClient
 
         Dim ip As String = " //" & opt.DocAddr & "//"
         Dim ar() As String = {}
-        Dim c As Integer = ParseNext(ar, ClientUS.ClientName, " ")
+        Dim c As Integer = ParseNext(ar, ClientName, " ")
         If c < 4 Then
             AddrPlat = ClientName & ip
             Exit Function
