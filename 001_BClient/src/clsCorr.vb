@@ -60,7 +60,7 @@ Public Class clsCorr
             Else
                 Dim cur As System.Data.Common.DbDataReader
                 ' Quotes are doubled. The same filter is reused later to re-read the saved row.
-                updateWhere = "where corrinn='" & Replace(INN, "'", "''") & "' and corrsch= '" & Replace(RSCH, "'", "''") & "'"
+                updateWhere = "where corrinn='" & Replace(Left(INN, lnINN), "'", "''") & "' and corrsch= '" & Replace(Left(RSCH, lnRSCH), "'", "''") & "'"
                 cur = db.dbSelect("select * from corresp " & updateWhere, True)
                 ' A new pair saves the bank first. Nothing is inserted unless the bank id is
                 ' positive.
