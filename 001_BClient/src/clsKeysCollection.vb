@@ -273,8 +273,8 @@ Public Class clsKeysCollection
                     Me.Add(key)
                 End If
             End While
-            rs.Close()
         End If
+        rs.Close()
         rs = Nothing
     End Sub
 
@@ -322,6 +322,7 @@ Public Class clsKeysCollection
                     key.idKey = sKey
                     res.Add(key)
                 End If
+                rs.Close()
                 pos += 1
                 s = modString.Substr(sSign, vbCrLf, pos)
             Loop
