@@ -81,7 +81,7 @@ Public Class ListViewItemComparer
                     Case LVITEM_TYPES.LVIT_DATETIME : iReturn = compareDate(item1.SubItems(col).Text, item2.SubItems(col).Text)
                 End Select
             Else
-                iReturn = IIf(condition1, 1, -1)
+                iReturn = IIf(condition1 = condition2, 0, IIf(condition1, 1, -1))
             End If
             ' The direction comes from the list itself. Any exception, such as an item outside a
             ' ListView, makes the rows compare equal.
@@ -92,7 +92,9 @@ Public Class ListViewItemComparer
     End Function
     Private Function compareInteger(stext1 As String, stext2 As String) As Integer
         ' Empty text sorts first. Text that does not parse compares equal to anything.
-        If stext1.Length = 0 Then
+        If stext1.Length = 0 AndAlso stext2.Length = 0 Then
+            Return 0
+        ElseIf stext1.Length = 0 Then
             Return -1
         ElseIf stext2.Length = 0 Then
             Return 1
@@ -106,7 +108,9 @@ Public Class ListViewItemComparer
         End If
     End Function
     Private Function compareDecimal(stext1 As String, stext2 As String) As Integer
-        If stext1.Length = 0 Then
+        If stext1.Length = 0 AndAlso stext2.Length = 0 Then
+            Return 0
+        ElseIf stext1.Length = 0 Then
             Return -1
         ElseIf stext2.Length = 0 Then
             Return 1
@@ -125,7 +129,9 @@ Public Class ListViewItemComparer
         Return 0
     End Function
     Private Function compareDate(stext1 As String, stext2 As String) As Integer
-        If stext1.Length = 0 Then
+        If stext1.Length = 0 AndAlso stext2.Length = 0 Then
+            Return 0
+        ElseIf stext1.Length = 0 Then
             Return -1
         ElseIf stext2.Length = 0 Then
             Return 1
