@@ -51,7 +51,7 @@ Public Class clsMailer
             If sCmd.EndsWith("-mail") Then
                 sCmd = sCmd.Substring(0, sCmd.Length - 5).Trim
             End If
-            sArgs = "-compose ""to='" & sTo & "',subject='" & sSubj & "',attachment=file://" & sFileName & """"
+            sArgs = "-compose ""to='" & sTo.Replace("""", "\""") & "',subject='" & sSubj.Replace("""", "\""") & "',attachment='file://" & sFileName & "'"""
         Else
             sCmd = "" : sArgs = ""
         End If
@@ -72,6 +72,7 @@ Public Class clsMailer
                 ' The open command is read from HKLM only, even when the client name came from
                 ' HKCU.
                 sRes = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Clients\Mail\" & s.ToString & "\shell\open\command", "", "none")
+                If sRes Is Nothing Then sRes = ""
             End If
         Catch ex As Exception
             sRes = ""
