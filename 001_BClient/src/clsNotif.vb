@@ -55,6 +55,7 @@ Partial Public Class colSchet
                 Else
                     sSql = sSql & " SCHET.IDCLN=" & ClientUS.idClient
                 End If
+                rs.Close()
                 rs = db.dbSelect(sSql, True)
             End If
             Dim arrLvwItem As New ArrayList
@@ -89,6 +90,7 @@ Partial Public Class colSchet
                 lview.EndUpdate()
             End If
         Catch ex As Exception
+            If Not lview Is Nothing Then lview.EndUpdate()
             MessageBox.Show(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Cursor.Current = Cursors.Default
@@ -118,10 +120,10 @@ Partial Public Class colSchet
                         slist.Add(nSchet)
                     End If
                 End While
-                rs.Close()
                 nSchet = Nothing
                 GetFromDB = True
             End If
+            rs.Close()
         Catch ex As Exception
             MessageBox.Show(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
@@ -190,7 +192,7 @@ Partial Public Class colSchet
                 .Delete()
                 ' This key must match the one GetFromDB built from account number and date, or the
                 ' entry stays.
-                Me.Remove("k" & .NSCH & .OperDate)
+                Me.Remove("k" & .NSCH & .OperDate.ToString)
                 ' Removes the first selected item, so a selection must exist whenever a list view
                 ' is passed.
                 If Not ListView Is Nothing Then ListView.Items.Remove(ListView.SelectedItems(0))
@@ -447,6 +449,8 @@ Partial Public Class colSchet
             ' Any failure gives a not-ready result, so callers offer requests instead of showing
             ' the error.
             res.IsReady = False
+        Finally
+            If Not rs Is Nothing AndAlso Not rs.IsClosed Then rs.Close()
         End Try
         build_1 = res
     End Function
@@ -476,8 +480,8 @@ Public Class colTypeRequest
                     If Not cmb Is Nothing Then cmb.Items.Add(itm.Name)
                 End If
             End While
-            rs.Close()
         End If
+        rs.Close()
     End Sub
     Public Function Add(ByVal Name As String, ByVal Code As String) As clsTypeRequest
         Dim itm As New clsTypeRequest
