@@ -19,7 +19,7 @@ Public Class clsOborot
     ''' </summary>
     Public Function ToDB() As Boolean
         Dim dFields As New Dictionary(Of String, Object)
-        Dim rdr As Common.DbDataReader
+        Dim rdr As Common.DbDataReader = Nothing
 
         Dim st, s As String
         st = "oborot"
@@ -52,6 +52,7 @@ Public Class clsOborot
             If cou > 1 Then
                 db.dbExec("delete " & s & wh)
             ElseIf cou = 1 Then
+                rdr.Close()
                 rdr = db.dbSelect("select * " & s & wh, True)
 
                 If rdr.HasRows Then
@@ -112,6 +113,7 @@ Public Class clsOborot
 
             Exit Function
         Catch ex As Exception
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
             MSGError(System.Reflection.MethodBase.GetCurrentMethod().ToString & " - " & ex.Message, "", True)
 
         End Try
