@@ -318,6 +318,7 @@ Public Class clsOptions
                 SaveOptions()
             End If
         End If
+        f.Dispose()
         f = Nothing
     End Function
     ''' <summary>
@@ -699,9 +700,12 @@ Public Class clsOptions
     ''' Writes the dialog back into opt and ClientUS. Returns False when a field cannot be parsed.
     ''' </summary>
     Private Function ReadFormParams() As Boolean
-        ' Empty, non-numeric or out-of-range text in any parsed box ends in the Catch with False.
-        ' Fields assigned before the failing line keep their new values in opt, including INN, KPP
-        ' and OKATO on ClientUS. EditOptions then saves neither.
+        ' Empty, non-numeric or out-of-range text in any parsed box ends in the Catch with False
+        ' and an error message. The values that From copies get their previous values back in opt,
+        ' as do INN, KPP and OKATO on ClientUS. EditOptions then saves neither.
+        Dim prev As clsOptions = New clsOptions
+        Dim prevINN = ClientUS.INN, prevKPP = ClientUS.KPP, prevOKATO = ClientUS.OKATO
+        prev.From(opt)
         Try
             ReadFormParams = True
 
@@ -814,7 +818,12 @@ Public Class clsOptions
                 .ShowFormInMessage = f.chkShowFormInMessage.CheckState = CheckState.Checked
             End With
         Catch ex As Exception
+            opt.From(prev)
+            ClientUS.INN = prevINN
+            ClientUS.KPP = prevKPP
+            ClientUS.OKATO = prevOKATO
             ReadFormParams = False
+            MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod().ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
@@ -914,11 +923,9 @@ Public Class clsOptions
                         started_options = New clsOptions
                         started_options.From(item)
                     End If
-                    startx = i - 1
-                    ' Turns the section index into the position in aoptions when a section was
-                    ' skipped. A match in section 2 after an unparsable section 1 gives i - 1 = 1
-                    ' and Count = 1, so 0.
-                    If startx > 0 And startx = aoptions.Count Then startx -= 1
+                    startx = aoptions.Count - 1
+                    ' The position in aoptions, which holds only the sections that parsed. A match
+                    ' in section 3 after two unparsable sections gives Count = 1, so 0.
                 ElseIf Not onlySearch Then
                     ' Connection, proxy and window values are shared by all clients. Loading
                     ' copies them from every other client's section into Me, and ToINInext copies
@@ -1047,8 +1054,7 @@ getout:
         SetNameINIfile(CFORMAT_PARAMS_KEYPAR)
         ' The current Client.cfg is moved to BACKUP before writing because the new file is opened
         ' with FileMode.CreateNew, which fails if the file already exists. When nothing is written
-        ' below, that move has still happened. FromINI then restores from the backup, since
-        ' Client.cfg is missing.
+        ' below or the write fails, the copy is moved back from BACKUP.
         MoveFile(pathData & mNameINI, UnchkPath(pathData) & "\BACKUP\" & mNameOLD_INI, True)
         tmp = ""
         For i = 0 To aselitem.Count - 1
@@ -1061,6 +1067,7 @@ getout:
             buff = System.Text.Encoding.GetEncoding(1251).GetBytes(SetMultiText(tmp))
             ToINInext = SaveBinToFile(buff, pathData & mNameINI, FileMode.CreateNew, FileAccess.Write)
         End If
+        If Not ToINInext Then MoveFile(UnchkPath(pathData) & "\BACKUP\" & mNameOLD_INI, pathData & mNameINI, True)
     End Function
 
     ''' <summary>
