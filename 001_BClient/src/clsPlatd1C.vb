@@ -179,9 +179,11 @@ Public Class clsPlatd1C
         End If
 
         s = FindStrParam(ar_str, C_SUM, k, False)
-        ' Removes group separators and spaces and maps both ',' and '.' to the current decimal
-        ' separator. "1 234,50" and "1234.50" both parse as 1234.50 in either culture.
-        Dim money As String = s.Trim.Replace(Application.CurrentCulture.NumberFormat.NumberGroupSeparator, "") _
+        ' Removes group separators other than ',' and '.', and spaces, and maps both ',' and '.' to
+        ' the current decimal separator. "1 234,50" and "1234.50" both parse as 1234.50 in either culture.
+        Dim grpSep As String = Application.CurrentCulture.NumberFormat.NumberGroupSeparator
+        If grpSep = "," Or grpSep = "." Then grpSep = " "
+        Dim money As String = s.Trim.Replace(grpSep, "") _
                                   .Replace(" ", "").Replace(",", Application.CurrentCulture.NumberFormat.NumberDecimalSeparator).Replace(".", Application.CurrentCulture.NumberFormat.NumberDecimalSeparator)
         s = money
         Dim isParsed As Boolean = Decimal.TryParse(s, cplatd.SPLAT)
@@ -311,7 +313,7 @@ Public Class clsPlatd1C
         ' error.
         If Len(cplatd.Pochta) = 0 Then cplatd.Pochta = opt.DocVidPlat
         s = FindStrParam(ar_str, C_SROK & C_PLAT, k, False)
-        If Len(s) > 0 Then cplatd.DpolT = ShowDate(CDate(s))
+        If Len(s) > 0 And IsDate(s) Then cplatd.DpolT = ShowDate(CDate(s))
         Short.TryParse(FindStrParam(ar_str, C_QUEUE, k, False), cplatd.Priority)
         ' Zero or a value that does not parse counts as a missing Очередность.
         If cplatd.Priority Then
