@@ -1055,6 +1055,7 @@ Public Class clsPlatd
                      ex.Message, "ПЕЧАТ", False)
         Finally
             PictureObject1 = Nothing
+            If Not doc Is Nothing Then doc.Dispose()
             doc = Nothing
             rp = Nothing
         End Try

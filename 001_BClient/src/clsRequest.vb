@@ -112,6 +112,7 @@ Public Class clsReport
         Catch ex As Exception
             MSGError(L_ERR & " печати: " & ex.Message, "ПЕЧАТ", False)
         Finally
+            If Not rpt Is Nothing Then rpt.Dispose()
             rpt = Nothing
         End Try
 
@@ -285,8 +286,8 @@ Public Class clsRequestBank
         Dim v
         Dim b As clsBank
         Try
-            v = bnks.GetEnumerator
             If bnks Is Nothing Then Exit Try
+            v = bnks.GetEnumerator
             ' Rows go to the database only when ComUpdateBank is set. n counts the rows for which
             ' ToDB returns more than 0.
             If opt.ComUpdateBank Then
@@ -406,12 +407,16 @@ Public Class clsRequestCourse
     Public Function IsAttribOK(Index As Integer, txt As String, ByRef err As String) As Boolean
         Select Case Index
             Case 1
-                ' Validating also stores the date, with the same write-back on failure. The range
+                ' Validating also stores the date when it parses. The range
                 ' check below compares it with whatever DateEnd already holds.
-                IsAttribOK = Date.TryParse(txt, DateBegin)
+                Dim dtBegin As Date
+                IsAttribOK = Date.TryParse(txt, dtBegin)
+                If IsAttribOK Then DateBegin = dtBegin
                 err = IIf(IsAttribOK, "", "Неверная дата !")
             Case 2
-                IsAttribOK = Date.TryParse(txt, DateEnd)
+                Dim dtEnd As Date
+                IsAttribOK = Date.TryParse(txt, dtEnd)
+                If IsAttribOK Then DateEnd = dtEnd
                 err = IIf(IsAttribOK, "", "Неверная дата !")
             Case Else
                 IsAttribOK = True
@@ -543,6 +548,7 @@ Public Class clsRequestOborot
                     .Text = Date2Text(DateBegin) & "|" & Date2Text(DateEnd) & "|" & SchetList & "}" & L_ZPR & " " & DatePeriod(DateBegin, DateEnd) & "}" & oborots
                 End If
             End With
+            ToMessage = True
         Catch ex As Exception
             MSGError(System.Reflection.MethodBase.GetCurrentMethod.ToString() & " - " & ex.Message, "", True)
             Exit Function

@@ -266,6 +266,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message & vbNewLine + L_ERR + " печати выписки за " + DateFormat(OperDate), "")
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try
@@ -406,6 +407,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message & vbNewLine & "Ошибка печати выписки за " + DateFormat(OperDate), "")
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try
@@ -570,6 +572,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(ex.Message & vbNewLine + " печать выписки за " + DateFormat(OperDate))
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try
@@ -634,6 +637,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(ex.Message & vbNewLine + " печать выписки за " + DateFormat(OperDate))
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try
@@ -744,6 +748,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(ex.Message & vbNewLine + " печать выписки за " + DateFormat(OperDate))
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try
@@ -825,6 +830,7 @@ Public Class clsSchet
         Catch ex As Exception
             MSGError(ex.Message & vbNewLine + " печать выписки за " + DateFormat(OperDate))
         Finally
+            If Not repFRX Is Nothing Then repFRX.Dispose()
             repFRX = Nothing
             myReport = Nothing
         End Try

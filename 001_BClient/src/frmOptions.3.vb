@@ -65,6 +65,7 @@ Partial Public Class frmOptions
         Catch ex As Exception
             MSGError(ex.Message, "ПЕЧАТ", True)
         Finally
+            If Not objRep Is Nothing Then objRep.Dispose()
             objRep = Nothing
             obj = Nothing
         End Try

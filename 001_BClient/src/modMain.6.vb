@@ -147,6 +147,7 @@ Partial Module modMain
                                             frep.Show(True)
                                         End If
                                     End If
+                                    frep.Dispose()
                                 End If
                             End If
                         End If

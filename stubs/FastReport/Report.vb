@@ -5,6 +5,7 @@ Imports System.Drawing.Printing
 Imports System.Text.RegularExpressions
 
 Public Class Report
+    Implements IDisposable
     Private ReadOnly mPages As New List(Of ReportPage)
     Private ReadOnly mParams As New System.Collections.Generic.Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
     Private mRows As List(Of PreparedRow)
@@ -24,6 +25,13 @@ Public Class Report
         For Each p As XElement In x.Elements("ReportPage")
             mPages.Add(Base.FromXml(p))
         Next
+    End Sub
+
+    ''' <summary>Drops the loaded pages, parameters and prepared rows.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mPages.Clear()
+        mParams.Clear()
+        mRows = Nothing
     End Sub
 
     Public Sub SetParameterValue(ByVal complexName As String, ByVal value As Object)
