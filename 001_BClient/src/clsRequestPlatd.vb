@@ -246,6 +246,7 @@ Public Class clsRequestPlatd
                     CntReadedDocs += 1
                 Loop
             End If
+            If Msg <> "" Then MSGError(Msg, "", True)
             Return CntUpdatedDoc
         Catch ex As Exception
             MSGError(Reflection.MethodBase.GetCurrentMethod().ToString & " - " & ex.Message, "", True)
