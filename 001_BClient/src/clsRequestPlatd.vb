@@ -228,6 +228,7 @@ Public Class clsRequestPlatd
         Dim Msg = ""
         Dim CntUpdatedDoc As Int16 = 0
         Try
+            If docs Is Nothing Then Exit Try
             Dim CntDocs = docs.Count
             Dim CntReadedDocs = 0
             Dim klp As Object = docs.GetEnumerator

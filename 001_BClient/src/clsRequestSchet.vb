@@ -86,7 +86,7 @@ Public Class clsRequestSchet
                 txt = ClientUS.ClientName
                 txt = txt & "}" & Me.result & "}"
 
-                Dim klp As Object = schs.GetEnumerator
+                Dim klp As Object = Nothing
                 If Not schs Is Nothing Then
                     Dim [Enum] As IDictionaryEnumerator
                     Dim Sch As clsSchet
@@ -118,7 +118,7 @@ Public Class clsRequestSchet
         Dim CntUpdatedSch As Int16 = 0
         Try
             Dim klp
-            klp = schs.GetEnumerator
+            klp = Nothing
             If Not schs Is Nothing Then
                 Dim [Enum] As IDictionaryEnumerator
                 Dim Sch As clsSchet
