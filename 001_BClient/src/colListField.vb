@@ -29,6 +29,7 @@ Public Class colListField
     End Function
     Public Function Add(ByVal lf As clsListField) As Boolean
         Dictionary.Add("k" & lf.Index.ToString, lf)
+        Add = True
     End Function
 
     Default Public ReadOnly Property Item(ByVal IndexKey As Integer) As clsListField
@@ -171,6 +172,7 @@ Public Class colListField
             If dr Is Nothing Then Exit Function
         End If
         If Not dr.HasRows Then
+            dr.Close()
             Exit Function
         End If
         Dim lf As clsListField
@@ -185,6 +187,7 @@ Public Class colListField
 
             End If
         Loop
+        dr.Close()
         lf = Nothing
         GetFromDB = Dictionary.Count > 0
     End Function
