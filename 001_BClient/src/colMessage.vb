@@ -11,6 +11,7 @@ Partial Public Class colMessage
     Public Function GetFromDB(Optional ByRef lview As ListView = Nothing, Optional ByVal ListFields As colListField = Nothing _
                                                                  , Optional ByVal OutsMessages As Boolean = False) As Boolean
         Dim listItems As New ArrayList
+        Dim dr As Common.DbDataReader = Nothing
         GetFromDB = False
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -29,7 +30,7 @@ Partial Public Class colMessage
             End If
             s = "select * from message " & s & " order by dattime desc"
 
-            Dim dr As Common.DbDataReader = db.dbSelect(s, True)
+            dr = db.dbSelect(s, True)
             Call Clear()
             Dim newMessage As clsMessage
             Dim lvi As ListViewItem
@@ -58,11 +59,12 @@ Partial Public Class colMessage
                 ' instead of one by one.
                 lview.Items.AddRange(listItems.ToArray(GetType(ListViewItem)))
                 listItems.Clear()
-                lview.EndUpdate()
             End If
         Catch ex As Exception
             MessageBox.Show(Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
+            If lview IsNot Nothing Then lview.EndUpdate()
             Cursor.Current = Cursors.Default
         End Try
     End Function
