@@ -80,6 +80,7 @@ Public Class PlatdTests
             Assert.Equal(1, Import("ImportFromTXT", f, report, all))
             Assert.Equal(1, all)
             Assert.Contains("в строке 2", report)
+            Assert.Contains("1-сохранено", report) ' not signed: the option to sign imported orders is off
         End Using
     End Sub
 End Class

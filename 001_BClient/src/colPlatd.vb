@@ -32,7 +32,7 @@ Public Class colPlatd
         Dim sWhere As String
         Dim sOrder As String
         Dim lvI As ListViewItem
-        Dim rsCLN As Common.DbDataReader
+        Dim rsCLN As Common.DbDataReader = Nothing
         Dim PD As clsPlatd
         Dim flAdd As Boolean
         Try
@@ -137,8 +137,10 @@ Public Class colPlatd
                 lview.EndUpdate()
             End If
         Catch ex As Exception
+            If lview IsNot Nothing Then lview.EndUpdate()
             MessageBox.Show(MethodBase.GetCurrentMethod().ToString + " - " + ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If rsCLN IsNot Nothing AndAlso Not rsCLN.IsClosed Then rsCLN.Close()
             Cursor.Current = Cursors.Default
         End Try
     End Sub
@@ -357,7 +359,6 @@ Public Class colPlatd
                 If PD.GetSignCount > 0 Then
                     If DialogResult.Yes = MessageBox.Show(sMessage & vbCrLf & UWord(L_DOC) & " " & L_PODP & "ан: " & PD.GetAllSignFIO() & vbCrLf & vbCrLf & "Вы действительно хотите удалить " & L_DOC & ", содержащий " & L_PODP & "и ?", "Внимание! Удаляете " & L_PODP & "анный " & L_DOC & "!", MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
                         flDelete = True
-                        GenerateEvent("удл.Д", "Удален " & L_DOC & "  №" & PD.NPLAT & " от " & PD.DPLAT & " на сумму " & PD.AttribText(3) & " " & L_PODP & "и: " & PD.GetAllSignFIO())
                     End If
                 Else
                     flDelete = True
@@ -377,6 +378,7 @@ Public Class colPlatd
             If PD.Delete Then
                 Remove("k" & PD.IDPlatd)
                 Delete = G_STATUS_EDIT.GB_SE_SAVE
+                If Not isGroup And PD.Docstat <> G_STATUS_DOC.GB_D_SENT And PD.GetSignCount > 0 Then GenerateEvent("удл.Д", "Удален " & L_DOC & "  №" & PD.NPLAT & " от " & PD.DPLAT & " на сумму " & PD.AttribText(3) & " " & L_PODP & "и: " & PD.GetAllSignFIO())
                 GenerateEvent("удл.Д", "Удален " & L_DOC & "  №" & PD.NPLAT & " от " & PD.DPLAT.ToLongDateString & " на сумму " & PD.AttribText(3))
 
                 ' The list is reloaded only for single deletions. The group caller reloads it
@@ -920,6 +922,7 @@ lecdoc:     Not_Signed = Signed
                 sOutTextAll = clPD1C.Set1CHeader(cSch(0), DateBegin, DateEnd, Not forOutSchet)
                 For n_sch As Integer = 0 To cSch.Length - 1
                     Dim InOst, sumDebet, sumCredt, OutOst As Decimal
+                    strOst = ""
                     ' The balance block is computed only for single-day exports, and only when the
                     ' account's turnover matches the loaded documents.
                     If forOutSchet AndAlso getDetailParamRSchet(DateBegin, cSch(n_sch), InOst, sumDebet, sumCredt, OutOst) Then
@@ -1139,9 +1142,10 @@ ende:
         ' Left-padding to six characters makes the text MAX agree with the numeric maximum: "87"
         ' becomes "000087" and so sorts below "000100". A number longer than six digits is cut to
         ' its last six.
+        If sNSCHS = "" Then Return 0
         Dim rs As System.Data.Common.DbDataReader = db.dbSelect("SELECT max(Right('000000' + nplat, 6)) as maxnplat FROM platd WHERE ltrim(rtrim(tdoc))= 'П' AND rscha IN (" & sNSCHS & ")", True)
         Using rs
-            If rs.Read Then
+            If rs.Read AndAlso Not rs.IsDBNull(0) Then
                 sMaxNPlat = rs("maxnplat")
             End If
         End Using
@@ -1217,7 +1221,7 @@ ende:
         If ParseNext(aLines, ss, vbCrLf) < 1 Then GoTo finb
 
         x = New clsPlatd1C
-        ' A file whose second line starts with the 1C header is rejected, because the options name
+        ' A file whose first line starts with the 1C header is rejected, because the options name
         ' the wrong format.
         If aLines(1).ToUpper.StartsWith(CType(x, clsPlatd1C).getFormatHead()) Then
             MessageBox.Show("Данные записаны в формате 1С" & vbCrLf & "в параметрах задайте правильный формат..", "Предупреждение", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -1277,7 +1281,7 @@ ende:
                         sResult = sResult & s3
                         If s3 = "+" Then
                             iAdd = iAdd + 1
-                            If sResDoc = D_Err_level.D_Err_none And Not flDocImp Then
+                            If sResDoc = D_Err_level.D_Err_none And opt.DocIMPSignDoc And Not flDocImp Then
                                 nSign += 1
                             Else
                                 nSave += 1
