@@ -207,13 +207,18 @@ Public Class frmBank
             End If
 
             ' StartSeans runs only if at least one request succeeded.
-            If k > 0 Then StartSeans()
+            If k > 0 Then
+                k = 0
+                StartSeans()
+            End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If k > 0 Then StartSeans()
         Finally
             Cursor.Current = Cursors.Default
             mnu_sync.Enabled = True
-            btnRequestAll.Enabled = True
+            btnRequestAll.Enabled = Not isReadOnly
         End Try
     End Sub
 
@@ -251,7 +256,7 @@ Public Class frmBank
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
