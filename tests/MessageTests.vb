@@ -42,6 +42,15 @@ Public Class MessageTests
         Assert.False(New clsMessage().FromFile(1, id & ".1", Dir & "OUT", False))
     End Sub
 
+    ' The date fields of a request open the picker at today's date (frmMessage.getDate).
+    <Fact>
+    Sub DatePickerOpensAtToday()
+        Using f As New frmCalendar
+            f.date = Date.Now
+            Assert.Equal(Date.Today, f.MCalendar.SelectionStart.Date)
+        End Using
+    End Sub
+
     <Fact>
     Sub StatementRequestIsSplitIntoPeriods()
         Using CloseDialogs()

@@ -25,7 +25,7 @@
         '
         Me.MCalendar.BackColor = System.Drawing.SystemColors.InactiveCaption
         Me.MCalendar.Location = New System.Drawing.Point(1, -1)
-        Me.MCalendar.MaxDate = New Date(2025, 12, 31, 0, 0, 0, 0)
+        Me.MCalendar.MaxDate = System.Windows.Forms.DateTimePicker.MaximumDateTime
         Me.MCalendar.MaxSelectionCount = 1
         Me.MCalendar.MinDate = New Date(1991, 1, 1, 0, 0, 0, 0)
         Me.MCalendar.Name = "MCalendar"
