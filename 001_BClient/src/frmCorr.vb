@@ -203,7 +203,10 @@ Public Class frmCorr
     Private Function FindBank(ByRef ccorr As clsCorr, ByVal bankId As Integer) As Boolean
         Dim cbank As clsBank = cbanks.GetBank(bankId)
         FindBank = False
-        If cbank Is Nothing Then Exit Function
+        If cbank Is Nothing Then
+            ccorr.Bank.FromBank(New clsBank)
+            Exit Function
+        End If
         ccorr.Bank.FromBank(cbank)
         ' Bank details are copied whenever the bank id is found. True only if the bank also has a
         ' non-empty name.
@@ -244,7 +247,7 @@ Public Class frmCorr
         If doSave Then
             ' A non-blank alias is saved only if no other counterparty already has it.
             If txtAlias.Text.Trim.Length > 0 Then
-                sSql = "select corrname, corrsch from corresp where corralias='" & Replace(txtAlias.Text, "'", "''") & "' and corrid<>" & m_corrA.IDCorr
+                sSql = "select corrname, corrsch from corresp where corralias='" & Replace(txtAlias.Text.Trim, "'", "''") & "' and corrid<>" & m_corrA.IDCorr
                 With db.dbSelect(sSql, True)
                     If Not .HasRows Then isupdate = True
                     .Close()
