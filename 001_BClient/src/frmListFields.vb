@@ -174,7 +174,7 @@ Public Class frmListFields
         If Not mcolListFS.Item(GroupName.SelectedIndex + 1) Is Nothing Then
             ' Width is kept within 10 to 500 pixels, for example 5 becomes 10 and 9999 becomes
             ' 500.
-            If wd < 10 Then wd = 10 : blnChanged = True
+            If wd < 10 Then wd = 10
             If wd > 500 Then wd = 500 : blnChanged = True
             If blnChanged Then
                 ' Writing the clamped text raises TextChanged again, but the value is then in
