@@ -229,7 +229,7 @@ Public Class frmMessage
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Инфо", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -272,8 +272,8 @@ Public Class frmMessage
         End If
 
         ' Only characters in the attribute boxes count, not txtResult. A single field holding
-        ' "5" gives nChar = 1, and the message is treated as cancelled.
-        If nChar > 1 Then
+        ' "5" gives nChar = 1, and the message is saved.
+        If nChar > 0 Then
             Request.ToMessage(tmpObj)
             tmpObj.Status = "Новое"
             tmpObj.TimeLine = Now()
@@ -361,6 +361,10 @@ Public Class frmMessage
         cmdFile.Visible = False
         ' A change of type drops any attachment chosen earlier.
         IsAttach = False
+
+        If Request Is Nothing Then
+            Exit Sub
+        End If
 
         If tmpObj.InOut = MESSAGE_INOUT.MESAGE_IN Or sRq.key = "Т" Then
             txtResult.Text = Request.AttribText(nText)
