@@ -364,6 +364,7 @@ Partial Public Class frmOptions
         idFileClient = 0 : Integer.TryParse(LT(1), idFileClient)
         If (ClientUS.idClient <> idFileClient) Then
             MSGError(SERT_BOOK_HEADER & vbNewLine & fileSertBook & vbNewLine & "предназначена для другого " & L_CLIENT & "а!", "", True)
+            Exit Sub
         End If
 
         mSertBookDate = LT(2) : sSert = LT(3) : nMaxSign = 0
@@ -399,7 +400,7 @@ Partial Public Class frmOptions
                 ' or the clsKey use changes.
                 sSertPubKey = LT(3) : sign_owner = LT(4) : sign_keyid = LT(5)
                 ' An entry whose id is 0 or not a number is dropped.
-                If idSign <> 0 And sSertPubKey <> vbEmpty Then
+                If idSign <> 0 And sSertPubKey <> "" Then
                     nBlocks += 1 : Lsign(nBlocks) = New clsKey
                     Lsign(nBlocks).idSign = idSign
                     Lsign(nBlocks).idKey = sSertPubKey
