@@ -138,6 +138,7 @@ Partial Public Class frmOptions
             ShowKeys(False)
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Перенос " & L_KEY & "а " & L_ECP & " на " & L_KEY & "евой " & L_FLSH & "ь", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
