@@ -227,7 +227,7 @@ Partial Public Class frmPlatDoc
             NalogVisible(Len(.F101) = 2)
         End With
 
-        err_list = obj.Errors
+        err_list = tmpObj.Errors
         If Len(err_list) > 0 Then Call ShowDocErrors(True)
 
         Call setFrames(False)
