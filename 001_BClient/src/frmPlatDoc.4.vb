@@ -225,6 +225,8 @@ Partial Public Class frmPlatDoc
         ' idRunFunc records which field filled the list: 1 account, 2 INN, 3 name, 4 BIC. Case 4
         ' loads only the bank and leaves FldName at GB_Corr_id, so the correspondent lookup below
         ' is skipped.
+        Dim wasSetuping As Boolean = Me.isSetuping
+        Me.isSetuping = True
         Select Case idRunFunc
             Case 1 'tID
                 FldName = G_corr_find.GB_Corr_RSCH
@@ -250,6 +252,7 @@ Partial Public Class frmPlatDoc
                 End If
             End With
         End If
+        Me.isSetuping = wasSetuping
     End Sub
     Private Sub funKeyUp()
         If lboxFind.Visible Then
@@ -301,6 +304,7 @@ Partial Public Class frmPlatDoc
             .set_text(err_list)
         End With
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
     Private Sub winlist(ByRef wli As System.Windows.Forms.ComboBox)
         Dim I As Integer
