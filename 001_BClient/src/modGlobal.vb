@@ -105,7 +105,7 @@ Module modGlobal 'PlainText 2-byte Unicode /Notification GEMALTO USE DOS866  / C
     Public Const vbChecked As CheckState = CheckState.Checked
     Public Const vbUnchecked As CheckState = CheckState.Unchecked
     Public Const GB_SUMMA_FORMAT As String = "### ### ### ##0.00"
-    Public Const GB_DATE_FORMAT As String = "dd.mm.yyyy"
+    Public Const GB_DATE_FORMAT As String = "dd.MM.yyyy"
     ''' <summary>
     ''' VB date literals are month/day/year whatever the culture. These bounds mark "no date" and
     ''' the latest date, so compare against them rather than against Nothing.
