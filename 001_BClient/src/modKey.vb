@@ -509,6 +509,7 @@ Module modKey
 
         kres = GetKeySignFromBuff(key)
         i = kres.IndexOf(Chr(0))
+        ' The library ends the fingerprint with a line end before the NULs; i - 1 drops it too.
         If i > 0 Then kres = kres.Substring(0, i - 1)
         GetKeySign = kres
         If flagConvert Then GetKeySign = SignConvert(kres)
@@ -687,7 +688,7 @@ Module modKey
                     b = True
                 End If
 
-                If b And ReadKey(IIf(isSignKey, KEY_TYPE.K_PRI_SIGN, KEY_TYPE.K_PRIVATE), id, f + tempPriv, key) Then
+                If b AndAlso ReadKey(IIf(isSignKey, KEY_TYPE.K_PRI_SIGN, KEY_TYPE.K_PRIVATE), id, f + tempPriv, key) Then
                     If ClientUS.idClient <> key.OwnerGetKEYIdCln(True) Then
                         MessageBox.Show("Неверный " & L_KEY & " " & L_ECP _
                          , L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
