@@ -473,6 +473,7 @@ Partial Module modMain
     ''' </summary>
     Public Sub RestoreFormSetting(ByVal frm As System.Windows.Forms.Form, Optional ByVal bOnlyTopLeft As Boolean = False)
         Dim regMainKey As RegistryKey, regFolderKey As RegistryKey, regSubKey As RegistryKey
+        Dim regRootKey As RegistryKey = Nothing
         Dim wbuf As Int16
         Dim ScrSize As Rectangle = Screen.PrimaryScreen.WorkingArea
 
@@ -481,8 +482,8 @@ Partial Module modMain
                 If opt.ComFormSetting Then
                     ' Only existing keys are read. A missing level exits before the screen fit
                     ' below.
-                    regSubKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software")
-                    regFolderKey = regSubKey.OpenSubKey("DorveLix", True)
+                    regRootKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software")
+                    regFolderKey = regRootKey.OpenSubKey("DorveLix", True)
                     If regFolderKey Is Nothing Then
                         Exit Sub
                     End If
@@ -532,6 +533,11 @@ Partial Module modMain
 
         Catch e As Exception
             MSGError(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & e.Message, , True)
+        Finally
+            If regSubKey IsNot Nothing Then regSubKey.Close()
+            If regMainKey IsNot Nothing Then regMainKey.Close()
+            If regFolderKey IsNot Nothing Then regFolderKey.Close()
+            If regRootKey IsNot Nothing Then regRootKey.Close()
         End Try
 
     End Sub
@@ -576,6 +582,11 @@ Partial Module modMain
             End If
         Catch e As Exception
             MSGError(System.Reflection.MethodInfo.GetCurrentMethod.ToString & " - " & e.Message, , True)
+        Finally
+            If regSubKey IsNot Nothing Then regSubKey.Close()
+            If regMainKey IsNot Nothing Then regMainKey.Close()
+            If regFolderKey IsNot Nothing Then regFolderKey.Close()
+            If regRootKey IsNot Nothing Then regRootKey.Close()
         End Try
     End Sub
 
