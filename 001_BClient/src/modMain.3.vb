@@ -463,15 +463,18 @@ Partial Module modMain
                                     Dim IdCln As Integer
                                     IdCln = ClientUS.idClient
                                     ClientUS.idClient = lOwnerId
-                                    ' "С" messages are not written through ToDB. For the current
-                                    ' client, a positive Update result for "С" instead refreshes
-                                    ' ClientUS.
-                                    If mt <> "С" Then
-                                        msg.ToDB(lOwnerId)
-                                    End If
-                                    msg.MessageObject.Update(e)
-                                    Application.DoEvents()
-                                    ClientUS.idClient = IdCln
+                                    Try
+                                        ' "С" messages are not written through ToDB. For the current
+                                        ' client, a positive Update result for "С" instead refreshes
+                                        ' ClientUS.
+                                        If mt <> "С" Then
+                                            msg.ToDB(lOwnerId)
+                                        End If
+                                        msg.MessageObject.Update(e)
+                                        Application.DoEvents()
+                                    Finally
+                                        ClientUS.idClient = IdCln
+                                    End Try
                                 Else
                                     Dim id1 As Integer = 0
                                     If mt <> "С" Then
@@ -558,8 +561,9 @@ Partial Module modMain
         ' Ids below 1 return "" without a query. A missing row or an error also gives "".
         If id < 1 Then Return ret
 
+        Dim dbr As DbDataReader = Nothing
         Try
-            Dim dbr As DbDataReader = db.dbSelect("select clnname from client where idcln = " & id.ToString(), True)
+            dbr = db.dbSelect("select clnname from client where idcln = " & id.ToString(), True)
             If dbr.HasRows Then
                 dbr.Read()
                 ret = dbr("clnname").ToString
@@ -568,6 +572,8 @@ Partial Module modMain
             End If
         Catch ex As Exception
             MSGError(Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message, "", True)
+        Finally
+            If dbr IsNot Nothing Then dbr.Close()
         End Try
 
 
