@@ -263,6 +263,7 @@ Partial Module modMain
 		rqplatd = New clsRequestPlatd
 
 		CreateRqOborot = False
+		Dim isSaved As Boolean = True
 		If Len(sschet) > 0 Then
 			' редактируем один счет
 			rqob.SchetList = sschet.Trim
@@ -314,6 +315,7 @@ Partial Module modMain
 				' The first failed save stops the loop, so later pieces are not requested.
 				If Not SaveRQ(isAutoPilot, rqob, rqplatd, dtStart, dt) Then
 
+					isSaved = False
 					Exit Do
 
 				End If
@@ -322,13 +324,13 @@ Partial Module modMain
 
 		Else
 
-			SaveRQ(isAutoPilot, rqob, rqplatd, dtStart, dtStop)
+			isSaved = SaveRQ(isAutoPilot, rqob, rqplatd, dtStart, dtStop)
 		End If
 
 
 		' Requests are written as files, so the unsent count in the status bar is refreshed.
 		CheckMailBox(IfrmStart.StBar)
-		CreateRqOborot = True
+		CreateRqOborot = isSaved
 
 		rqplatd = Nothing
 		rqob = Nothing
@@ -410,7 +412,8 @@ Partial Module modMain
 		Dim asw() As Byte
 		ReDim asw(-1)
 		ReadStrFile = ""
-		' Returns "" when the file cannot be loaded. The bytes are decoded as code page 1251.
+		' Returns "" when the file cannot be loaded. The bytes are decoded as code page 1251. The
+		' blank-padded copy keeps LoadBinFile quiet and leaves the caller's sErr as it was.
 		If LoadBinFile(fName, asw, sErr & " ") Then ReadStrFile = Encoding.GetEncoding(1251).GetString(asw)
 	End Function
 
@@ -433,7 +436,7 @@ Partial Module modMain
         sChek = ReadStrFile(fpublic, sErrPub)
         iresult = Len(sNameFile) + Len(sChek)
         ' ключи не прочитались - разбираться будем потом
-        If iresult > 0 And (sErrPriv.Trim.Length = 0 And sErrPub.Trim.Length) = 0 Then
+        If Len(sNameFile) > 0 And Len(sChek) > 0 And sErrPriv.Trim.Length = 0 And sErrPub.Trim.Length = 0 Then
             ' Box layout: 3-character number, private key text, marker character, public key text.
             ' LoadKeyFromBox splits at the first marker character.
             sData = sNew & sNameFile & Chr(C_PASW_IS_MIXED) & sChek
@@ -442,8 +445,8 @@ Partial Module modMain
                     ' Both source key files are deleted only after the box file was written.
                     Kill(fprivate)
                     Kill(fpublic)
+                    SaveKeyToBox = True
                 End If
-                SaveKeyToBox = True
             End If
 
         Else
@@ -548,7 +551,7 @@ Partial Module modMain
 
 			If File.Exists(sFrom) Then
 				If File.Exists(sTo) Then
-					File.SetAttributes(sTo, File.GetAttributes(sTo) Or FileAttributes.Normal)
+					File.SetAttributes(sTo, File.GetAttributes(sTo) And Not FileAttributes.ReadOnly)
 					File.Delete(sTo)
 				End If
 				File.Copy(sFrom, sTo)
@@ -572,8 +575,10 @@ Partial Module modMain
 		' value is missing.
 		md = My.Computer.Registry.CurrentUser.OpenSubKey("Software")
 
-		If md.OpenSubKey("AKB Perm", False) IsNot Nothing Then
-			md = md.OpenSubKey("AKB Perm", False)
+		Dim mdApp As Microsoft.Win32.RegistryKey = md.OpenSubKey("AKB Perm", False)
+		If mdApp IsNot Nothing Then
+			md.Close()
+			md = mdApp
 
 			If isKeyDoc Then
 				pathKey = CStr(md.GetValue("Path to keys doc", ""))
@@ -595,8 +600,10 @@ Partial Module modMain
 		md = My.Computer.Registry.CurrentUser.OpenSubKey("Software")
 
 		' A value is written only when the subkey already exists. The function always returns "".
-		If md.OpenSubKey("AKB Perm", True) IsNot Nothing Then
-			md = md.OpenSubKey("AKB Perm", True)
+		Dim mdApp As Microsoft.Win32.RegistryKey = md.OpenSubKey("AKB Perm", True)
+		If mdApp IsNot Nothing Then
+			md.Close()
+			md = mdApp
 
             If isKeyDoc Then
                 md.SetValue("Path to keys doc", spath)
@@ -669,17 +676,23 @@ Partial Module modMain
             Cursor.Current = Cursors.WaitCursor
             myProcess.Start()
             Cursor.Current = Cursors.Default
+            If isSilent Then
+                myProcess.BeginOutputReadLine()
+                myProcess.BeginErrorReadLine()
+            End If
             ' Blocks the calling thread until the program exits. Returns the process Id, or 0 when
             ' the start failed.
             myProcess.WaitForExit()
             WaitForProcessToEnd = myProcess.Id
 
         Catch ex As Exception
+            Cursor.Current = Cursors.Default
             MessageBox.Show("При запуске приложения:" & vbCrLf & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
             WaitForProcessToEnd = 0
 
 
         End Try
+        myProcess.Dispose()
         myProcess = Nothing
     End Function
     Public Function CreateProcessNoWait(ByVal Exe As String, Optional ByVal Arguments As String = "", Optional ByVal WorkingDirectory As String = "") As Integer
