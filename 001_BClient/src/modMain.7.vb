@@ -137,14 +137,14 @@ Partial Module modMain 'part 7
     End Function
 
     Public Function BackupEvents(ByRef dbtempName As String, Optional ByVal filter As String = "") As Boolean
-        Dim dbt As clsAccess
+        Dim dbt As clsAccess = Nothing
+        Dim ds As DbDataReader = Nothing
         Const sTableName = "events"
         BackupEvents = False
 
         Cursor.Current = Cursors.WaitCursor
         Try
 
-            Dim ds As DbDataReader
             Dim sPath As String = UnchkPath(pathData) & "\BACKUP\"
             ' The name is set before the temp base is created, so the caller gets it even when the
             ' backup fails later.
@@ -186,12 +186,11 @@ Partial Module modMain 'part 7
                 BackupEvents = True
             End If
 
-            ds.Close()
-            dbt.Close()
-
         Catch ex As Exception
             MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message, L_ERR, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
+            If ds IsNot Nothing AndAlso Not ds.IsClosed Then ds.Close()
+            If dbt IsNot Nothing AndAlso dbt.IsConnected Then dbt.Close()
             Cursor.Current = Cursors.Default
         End Try
     End Function
@@ -377,8 +376,8 @@ Partial Module modMain 'part 7
                 corr.RSCH = sPar(5)
                 corr.Name = sPar(6)
                 corr.INN = sPar(7)
-                corr.KPP = sPar(8)
-                corr._alias = sPar(9)
+                If sPar.Length > 8 Then corr.KPP = sPar(8)
+                If sPar.Length > 9 Then corr._alias = sPar(9)
 
                 ok = ok And corr.isFill("")
                 If ok Then
