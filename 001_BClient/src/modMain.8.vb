@@ -110,6 +110,8 @@ Partial Module modMain
                 Select Case dt0.Day
                     Case 1, 2, 9
                         getCountWeekEnds += 1
+                    Case Else
+                        If dt0.DayOfWeek = DayOfWeek.Saturday Or dt0.DayOfWeek = DayOfWeek.Sunday Then getCountWeekEnds += 1
                 End Select
             ElseIf dt0.Month = 6 And dt0.Day = 12 Then
                 getCountWeekEnds += 1
@@ -250,8 +252,11 @@ Partial Module modMain
             For Each mo As ManagementObject In moc
                 If Not String.IsNullOrEmpty(fromWMI) Then fromWMI += ", "
                 fromWMI += mo("MACAddress").ToString()
+                mo.Dispose()
             Next
         End If
+        moc.Dispose()
+        mc.Dispose()
         fromWMI = fromWMI
     End Function
 

@@ -25,10 +25,18 @@ Namespace Global.System.Management
             Next
             Return col
         End Function
+
+        Public Sub Dispose()
+            mQuery = Nothing
+        End Sub
     End Class
 
     Public Class ManagementObjectCollection
         Inherits Collections.Generic.List(Of ManagementObject)
+
+        Public Sub Dispose()
+            Clear()
+        End Sub
     End Class
 
     Public Class ManagementObject
@@ -39,5 +47,9 @@ Namespace Global.System.Management
                 Return Properties(propertyName)
             End Get
         End Property
+
+        Public Sub Dispose()
+            Properties.Clear()
+        End Sub
     End Class
 End Namespace
