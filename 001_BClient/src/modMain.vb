@@ -395,8 +395,11 @@ Partial Module modMain
             ' The database is closed so the file can be copied, then reconnected right after.
             db.Close()
             Dim frTo As String = UnchkPath(pathData) + "\BACKUP\"
-            File.Copy(frFull, frTo + copyName, True)
-            db.Connect(frFull)
+            Try
+                File.Copy(frFull, frTo + copyName, True)
+            Finally
+                db.Connect(frFull)
+            End Try
             If File.Exists(frTo + copyName) Then
                 GenerateEvent("копБД", "создана копия " + L_BAZA + "ы данных " + copyName)
                 isOk = True
