@@ -471,11 +471,8 @@ Module modString
         Try
             'Datei als ReadOnlyCollection erstellen
             If IO.Directory.Exists(sPath) Then
-                ' If GetFiles throws for any subfolder, nothing from this tree is added.
-                Dim fileCollection As Collections.ObjectModel.ReadOnlyCollection(Of String) = _
-                My.Computer.FileSystem.GetFiles(sPath, _
-                Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, sFileName)
-                AddStrings(fileCollection, mDstCollection)
+                ' Each folder is searched on its own, so an unreadable subfolder only drops its own results.
+                FindFilesDir(sPath, sFileName, mDstCollection)
             End If
         Catch ex As Exception
         End Try
