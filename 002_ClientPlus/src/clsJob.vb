@@ -28,7 +28,7 @@ Public Class clsJob
 
         Try
             flOK = False
-            Using s As System.IO.FileStream = System.IO.File.OpenWrite(spath & mNameJOB & mJOB_END) ' открываем поток для записи
+            Using s As System.IO.FileStream = System.IO.File.Create(spath & mNameJOB & mJOB_END) ' открываем поток для записи
                 x = New XmlSerializer(GetType(clsJob))
                 x.Serialize(s, Me)
             End Using
@@ -105,6 +105,7 @@ Public Class clsJob
             s = mNameJOB & mJOB_BUSY
             ' After the rename to Job.xml.run, ReadJob finds no Job.xml and returns False.
             If System.IO.File.Exists(spath & mNameJOB) Then System.IO.File.Move(spath & mNameJOB, spath & s)
+            flOK = System.IO.File.Exists(spath & s)
         Catch ex As Exception
             MessageBox.Show(System.Reflection.MethodBase.GetCurrentMethod.ToString & " - " & ex.Message, "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
