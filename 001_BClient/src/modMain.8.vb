@@ -132,7 +132,7 @@ Partial Module modMain
             Dim myFVI As FileVersionInfo = FileVersionInfo.GetVersionInfo(FileName)
             hiddenTx += "v1.CompanyName=" + myFVI.CompanyName + Chr(13) + Chr(10)
             hiddenTx += "v1.ProductName=" + myFVI.ProductName + Chr(13) + Chr(10)
-            If myFVI.LegalCopyright.ToUpper().IndexOf(L_BNAME.ToUpper()) > 0 And myFVI.FileDescription.ToUpper() = L_PNAME Then
+            If myFVI.LegalCopyright.ToUpper().IndexOf(L_BNAME.ToUpper()) >= 0 And myFVI.FileDescription.ToUpper() = L_PNAME Then
 
                 Dim v1 As Double = Double.Parse(myFVI.ProductMajorPart.ToString("0000") + myFVI.ProductMinorPart.ToString("0000") _
                     + myFVI.ProductBuildPart.ToString("0000") + myFVI.ProductPrivatePart.ToString("0000"))
@@ -150,7 +150,7 @@ Partial Module modMain
         getVersionBclient = ""
         Try
             Dim myFVI As FileVersionInfo = FileVersionInfo.GetVersionInfo(FileName)
-            If myFVI.LegalCopyright.ToUpper().IndexOf(L_BNAME.ToUpper()) > 0 And myFVI.FileDescription.ToUpper() = L_PNAME Then
+            If myFVI.LegalCopyright.ToUpper().IndexOf(L_BNAME.ToUpper()) >= 0 And myFVI.FileDescription.ToUpper() = L_PNAME Then
                 getVersionBclient = myFVI.ProductVersion
             End If
         Catch ex As Exception

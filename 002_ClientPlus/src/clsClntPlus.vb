@@ -1229,7 +1229,7 @@ Public Class clsClntPlus
         Try
             fu.flOpen = False
             If File.Exists(fname) Then
-                File.SetAttributes(fname, FileAttributes.Normal Or File.GetAttributes(fname))
+                File.SetAttributes(fname, File.GetAttributes(fname) And Not FileAttributes.ReadOnly)
                 File.Delete(fname)
             End If
             TryKill = True

@@ -483,7 +483,9 @@ Public Class frmMain
         Dim oldEXE As String = pathWork & My.Application.Info.AssemblyName & "." & bDef.OLD_EXE
         isUpdate = False
         Try
-            myFInfo = FileVersionInfo.GetVersionInfo(pathWork & My.Application.Info.AssemblyName & "." & bDef.NEW_EXE)
+            If File.Exists(pathWork & My.Application.Info.AssemblyName & "." & bDef.NEW_EXE) Then
+                myFInfo = FileVersionInfo.GetVersionInfo(pathWork & My.Application.Info.AssemblyName & "." & bDef.NEW_EXE)
+            End If
             If File.Exists(oldEXE) Then
                 Dim verOldEXE As String = getVersionEXE(oldEXE)
                 If verOldEXE.Length = 0 Then
@@ -518,7 +520,7 @@ Public Class frmMain
         Try
             If File.Exists(sFrom) Then
                 If File.Exists(sTo) Then
-                    File.SetAttributes(sTo, File.GetAttributes(sTo) Or FileAttributes.Normal)
+                    File.SetAttributes(sTo, File.GetAttributes(sTo) And Not FileAttributes.ReadOnly)
                     File.Delete(sTo)
                 End If
                 File.Copy(sFrom, sTo)
@@ -536,7 +538,7 @@ Public Class frmMain
         isNewVersion = False
         Try
             Dim myFInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(FileName)
-            If myFInfo.LegalCopyright.ToUpper.IndexOf(L_BNAME.ToUpper) > 0 And _
+            If myFInfo.LegalCopyright.ToUpper.IndexOf(L_BNAME.ToUpper) >= 0 And _
             String.Compare(myFInfo.FileDescription.ToUpper, L_PNAME.ToUpper) = 0 Then
                 Dim verEXE As Double = Double.Parse(myFInfo.ProductMajorPart.ToString("0000") & myFInfo.ProductMinorPart.ToString("0000") & _
                                                     myFInfo.ProductBuildPart.ToString("0000") & myFInfo.ProductPrivatePart.ToString("0000"))
