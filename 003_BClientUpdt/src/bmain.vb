@@ -293,7 +293,7 @@ Module bmain
                         Case "/" & PARAM_PROXY_ADDR & "="
                             addr_proxy = c.Remove(0, n)
                         Case "/" & PARAM_PROXY_PORT & "="
-                            port_proxy = Integer.Parse(c.Remove(0, n))
+                            Integer.TryParse(c.Remove(0, n), port_proxy)
                     End Select
                 End If
             Next
@@ -490,7 +490,7 @@ Module bmain
         Try
             If IO.File.Exists(sFrom) Then
                 If IO.File.Exists(sTo) Then
-                    File.SetAttributes(sTo, File.GetAttributes(sTo) Or FileAttributes.Normal)
+                    File.SetAttributes(sTo, FileAttributes.Normal)
                     File.Delete(sTo)
                 End If
                 File.Copy(sFrom, sTo)
@@ -564,7 +564,7 @@ Module bmain
             'здесь особая проверка - парсим поля и если не совпадают - выходим
             'чтобы не ломать остальную клиентуру строкой замены и
             'строка версии FileVersionInfo и названий учреждений
-            If FInfo.LegalCopyright.ToUpper.IndexOf(L_BNAME.ToUpper) <= 0 Or
+            If FInfo.LegalCopyright.ToUpper.IndexOf(L_BNAME.ToUpper) < 0 Or
                  String.Compare(FInfo.FileDescription.ToUpper, L_PNAME.ToUpper) <> 0 Then Exit Function
 
             n = Double.Parse(FInfo.ProductMajorPart.ToString("0000") & FInfo.ProductMinorPart.ToString("0000") & FInfo.ProductBuildPart.ToString("0000") & FInfo.ProductPrivatePart.ToString("0000"))
