@@ -39,13 +39,13 @@ Public Class frmMain
         Try
             mHttp = DirectCast(WebRequest.Create(surl), HttpWebRequest)
             mHttp.Proxy = getProxy()
-            Dim oResponse As HttpWebResponse = DirectCast(mHttp.GetResponse(), HttpWebResponse)
-            Dim stm As Stream = oResponse.GetResponseStream()
-            Dim stmR As New StreamReader(stm, System.Text.Encoding.UTF8)
+            Using oResponse As HttpWebResponse = DirectCast(mHttp.GetResponse(), HttpWebResponse)
+                Dim stm As Stream = oResponse.GetResponseStream()
+                Using stmR As New StreamReader(stm, System.Text.Encoding.UTF8)
 
-            ss = stmR.ReadToEnd()
-            stmR.Close()
-            oResponse.Close()
+                    ss = stmR.ReadToEnd()
+                End Using
+            End Using
         Catch ex As Exception
             ViewError(ex, "")
         End Try
@@ -62,24 +62,24 @@ Public Class frmMain
             mHttp = DirectCast(WebRequest.Create(addr_info & cuinfo.Name), HttpWebRequest)
             mHttp.Proxy = getProxy()
 
-            mHttp.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip,deflate")
+            mHttp.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
 
 
-            Dim oResponse As HttpWebResponse = DirectCast(mHttp.GetResponse(), HttpWebResponse)
-            Dim stm As Stream = oResponse.GetResponseStream()
-            Dim tmpbuff As Byte() = New Byte(getSizeBuf(cuinfo.Size)) {}
-            Dim fs As New FileStream(spath & cuinfo.Name, FileMode.Create)
-            inext = stm.Read(tmpbuff, 0, tmpbuff.Length)
-            While inext > 0
-                fs.Write(tmpbuff, 0, inext)
-                icountAll += inext
-                icount += 1
-                ShowP(icount)
+            Using oResponse As HttpWebResponse = DirectCast(mHttp.GetResponse(), HttpWebResponse)
+                Dim stm As Stream = oResponse.GetResponseStream()
+                Dim tmpbuff As Byte() = New Byte(getSizeBuf(cuinfo.Size)) {}
+                Using fs As New FileStream(spath & cuinfo.Name, FileMode.Create)
+                    inext = stm.Read(tmpbuff, 0, tmpbuff.Length)
+                    While inext > 0
+                        fs.Write(tmpbuff, 0, inext)
+                        icountAll += inext
+                        icount += 1
+                        ShowP(icount)
 
-                inext = stm.Read(tmpbuff, 0, tmpbuff.Length)
-            End While
-            fs.Close()
-            oResponse.Close()
+                        inext = stm.Read(tmpbuff, 0, tmpbuff.Length)
+                    End While
+                End Using
+            End Using
             ShowP(icount)
             IReadFile = (icountAll = cuinfo.Size)
         Catch ex As Exception
