@@ -71,7 +71,7 @@ Public Class clsMailer
                 Dim s As String = CType(sMailerName, String)
                 ' The open command is read from HKLM only, even when the client name came from
                 ' HKCU.
-                sRes = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Clients\Mail\" & s.ToString & "\shell\open\command", "", "none")
+                sRes = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Clients\Mail\" & s & "\shell\open\command", "", "none")
                 If sRes Is Nothing Then sRes = ""
             End If
         Catch ex As Exception

@@ -189,8 +189,7 @@ Public Class clsRequestPlatd
     ''' Attributes are numbered 1 to 4. Choose returns Nothing for any other index.
     ''' </summary>
     Public Function AttribCount() As Integer
-        Dim result As Integer = 4
-        Return result
+        Return 4
     End Function
 
     Public Function AttribLabel(Index As Integer) As String
@@ -231,7 +230,7 @@ Public Class clsRequestPlatd
             If docs Is Nothing Then Exit Try
             Dim CntDocs = docs.Count
             Dim CntReadedDocs = 0
-            Dim klp As Object = docs.GetEnumerator
+            Dim klp As Object = Nothing
             If Not docs Is Nothing Then
                 Dim [Enum] As IDictionaryEnumerator
                 Dim pp As clsPlatd

@@ -52,8 +52,7 @@ Public Class clsRequestText
     End Sub
 
     Public Function AttribCount() As Integer
-        Dim result As Integer = 3
-        Return result
+        Return 3
     End Function
 
     Public Function AttribLabel(Index As Integer) As String

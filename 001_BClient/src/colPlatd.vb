@@ -673,7 +673,7 @@ lecdoc:     Not_Signed = Signed
         Next
         ' Left caps the summary header at 50 characters. The "}" after it separates the header
         ' from the document records.
-        msg.Text = Left(UWord(L_DOC) & "ов:" & nd.ToString.Trim & " на сумму:" & CStr(sm.ToString.Trim) & New System.Text.StringBuilder(" ", 50).ToString, 50) & "}" & tmpmss
+        msg.Text = Left(UWord(L_DOC) & "ов:" & nd.ToString.Trim & " на сумму:" & sm.ToString.Trim & New System.Text.StringBuilder(" ", 50).ToString, 50) & "}" & tmpmss
     End Sub
 
     Public Function Add(ByVal pld As clsPlatd, Optional ByVal num_field As Short = 0, Optional ByVal ckey As Integer = -1) As Boolean
@@ -1068,7 +1068,7 @@ ende:
                     Next
                     outText &= Uword(L_DOC) & "ов: " & CStr(Count)
                     If nd_sp > 0 Then
-                        outText &= "   списано на сумму" & "" & ShowCurrency(sumspisan, 0) & " (" & CStr(nd_sp) & ")"
+                        outText &= "   списано на сумму" & ShowCurrency(sumspisan, 0) & " (" & CStr(nd_sp) & ")"
                     End If
                     If nd > 0 Then
                         outText &= "   поступило на сумму" & "" & ShowCurrency(sumvxod, 0) & " (" & CStr(nd) & ")"

@@ -29,7 +29,7 @@ Public Class frmMsgBox
     End Sub
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
-        If CStr(cmdPrint.Text).StartsWith("Печ") Then
+        If cmdPrint.Text.StartsWith("Печ") Then
             Dim a As New clsReport()
             a.Print(Showtext, "", False)
             a = Nothing

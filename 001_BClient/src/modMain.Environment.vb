@@ -18,13 +18,13 @@ Partial Module modMain
 
         For i = Len1 To 1 Step -1
             ik = Mid$(s1, i, 1)
-            jk = Mid$(CStr("73240359468"), Len1 - i + 1, 1)
+            jk = Mid$("73240359468", Len1 - i + 1, 1)
             Summ = Summ + ik * jk
         Next i
         For i = 1 To Len2
             ik = Mid$(s2, i, 1)
             If i <> 3 Then
-                jk = Mid((CStr("73240359468")), (i + 2), 1)
+                jk = Mid("73240359468", (i + 2), 1)
             Else
                 jk = 10
             End If
@@ -42,7 +42,7 @@ Partial Module modMain
         RS = InStr("ABCEHKMPTX", UCase$(NN), CompareMethod.Binary)
         RL = InStr("АВСЕНКМРТХ", UCase$(NN), CompareMethod.Binary)
         If RS + RL > 0 Then
-            nDigit = Mid$(CStr("0123456789"), RS + RL, 1)
+            nDigit = Mid$("0123456789", RS + RL, 1)
         Else
             nDigit = CInt(NN)
         End If
@@ -239,8 +239,6 @@ Partial Module modMain
             Next
         Catch ex As Exception
         End Try
-
-        ClearOldBackups = ClearOldBackups
     End Function
 
     Private Function fromWMI() As String
@@ -257,7 +255,6 @@ Partial Module modMain
         End If
         moc.Dispose()
         mc.Dispose()
-        fromWMI = fromWMI
     End Function
 
     Public Function CheckKeyEnv(ByRef sInfo As String, ByRef bClientGenFound As Boolean) As Boolean

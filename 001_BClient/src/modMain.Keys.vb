@@ -97,8 +97,8 @@ Partial Module modMain
 		lvY = dt.Year
 		lvY -= IIf(year > 0, year, 1970)
 		lvY = lvY * 31556926
-		lvM = CLng(lvM) * 2629743
-		lvD = (CLng(lvD) * 86400)
+		lvM = lvM * 2629743
+		lvD = lvD * 86400
 
 		getUnixTime = lvY + lvM + lvD
 	End Function

@@ -6,7 +6,7 @@ Imports System.Data.Common
 Imports System.Data.OleDb
 
 
-Partial Module modMain 'part 7
+Partial Module modMain
 
 
     Public Function ImportINI(sFileName As String) As Boolean

@@ -506,7 +506,7 @@ Module modString
                           ByVal mDstCollection As Collections.ObjectModel.Collection(Of String))
         Dim strItem As String
         For Each strItem In mSrcCollection
-            mDstCollection.Add(CStr(strItem))
+            mDstCollection.Add(strItem)
         Next
     End Sub
 

@@ -89,7 +89,6 @@ Module bmain
         End Function
 
         Public Function WriteLog(ByVal stext As String) As Boolean
-            stext = stext
             m_log = m_log & stext & vbCrLf  'CRLF !!
             Return SaveToLog(stext)
         End Function
