@@ -558,18 +558,18 @@ Public Class clsAccess
     Private Sub getListTables(ByRef slist As List(Of String))
         slist = New List(Of String)
         Dim dt As System.Data.DataTable = connection.GetSchema("Tables")
-        For Each rwows As System.Data.DataRow In dt.Rows
+        For Each row As System.Data.DataRow In dt.Rows
             ' Names are lowered so callers can compare against the lower-case entries of m_tables.
-            slist.Add(rwows.Item("TABLE_NAME").ToString.ToLower)
+            slist.Add(row.Item("TABLE_NAME").ToString.ToLower)
         Next
     End Sub
     Private Function getListColumns(ByRef slist As List(Of String), ByVal tabname As String) As Int32
         slist = New List(Of String)
         Dim dt As System.Data.DataTable = connection.GetSchema("Columns")
-        For Each rwows As System.Data.DataRow In dt.Rows
+        For Each row As System.Data.DataRow In dt.Rows
             ' tabname must be lower case, since schema names are lowered before comparing.
-            If rwows.Item("TABLE_NAME").ToLower = tabname Then
-                slist.Add(rwows.Item("COLUMN_NAME").ToString.ToLower)
+            If row.Item("TABLE_NAME").ToLower = tabname Then
+                slist.Add(row.Item("COLUMN_NAME").ToString.ToLower)
             End If
         Next
         Return slist.Count

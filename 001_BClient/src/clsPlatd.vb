@@ -826,7 +826,7 @@ Public Class clsPlatd
         Dim doc As FastReport.Report
         Dim PictureObject1 As FastReport.PictureObject
         Dim stampname As String = "stamp"
-        Dim LenlibsbufStamp As IntPtr
+        Dim hStamp As IntPtr
         Dim bIsHasUIN As Boolean
 
         Dim doc_type As DOCS_TYPES
@@ -836,7 +836,7 @@ Public Class clsPlatd
         bIsHasUIN = False
 
         doc_type = getDocTypeID(TDOC)
-        LenlibsbufStamp = CType(0, IntPtr)
+        hStamp = CType(0, IntPtr)
 
         Dim a14 As Boolean = True
         Try
@@ -1016,7 +1016,7 @@ Public Class clsPlatd
                     Dim bm1 As Bitmap = My.Resources.ResourceManager.GetObject(stampname)
                     ' GetHbitmap creates a GDI handle that the garbage collector does not release.
                     ' DeleteObject after printing frees it.
-                    LenlibsbufStamp = bm1.GetHbitmap()
+                    hStamp = bm1.GetHbitmap()
 
                     PictureObject1 = doc.FindObject(stampname)
                     PictureObject1.Image = bm1
@@ -1048,7 +1048,7 @@ Public Class clsPlatd
                 MSGError(rp.GetError, "ПЕЧАТ", False)
             End If
 
-            If LenlibsbufStamp <> CType(0, IntPtr) Then DeleteObject(LenlibsbufStamp)
+            If hStamp <> CType(0, IntPtr) Then DeleteObject(hStamp)
         Catch ex As Exception
             MSGError(L_ERR & " печати " & L_DOC & "а" & vbCrLf & _
                      "№" & NPLAT & "  " & SummaCB(SPLAT) & vbCrLf & _

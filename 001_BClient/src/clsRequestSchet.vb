@@ -17,7 +17,7 @@ Public Class clsRequestSchet
         Try
 
             Dim Sch As clsSchet
-            Dim sams As New colSchet
+            Dim accounts As New colSchet
 
             Dim str() As String = MsgBuffer.Split("}")
 
@@ -54,18 +54,18 @@ Public Class clsRequestSchet
                                 .ValCode = param(5)
                                 .IDcln = Int32.Parse(param(6))
                             End With
-                            sams.Add(Sch)
+                            accounts.Add(Sch)
                         End If
                     End If
                 Next
 
-                If sams.Count > 0 Then
-                    result = sams
+                If accounts.Count > 0 Then
+                    result = accounts
                 End If
             End If
 
 
-            sams = Nothing
+            accounts = Nothing
             Sch = Nothing
 
             Return result

@@ -283,8 +283,8 @@ Public Class clsSchet
         Dim outRec As clsPlatd
         Dim arStr As String
         Dim rs As DbDataReader
-        Dim cntMat, cntAss As Integer
-        Dim summat, sumass As Decimal
+        Dim cntDebet, cntCredit As Integer
+        Dim sumDebet, sumCredit As Decimal
         Dim status As G_STATUS_EDIT = G_STATUS_EDIT.GB_SE_CANCEL
         Try
             myReport = New clsReport()
@@ -342,12 +342,12 @@ Public Class clsSchet
                         ' with this account on both sides counts as a debit.
                         If outRec.a.RSCH = NNSCH And outRec.a.Bank.BIC = "045773756" Then
                             ' списание со счета 
-                            summat += outRec.SPLAT
-                            cntMat += 1
+                            sumDebet += outRec.SPLAT
+                            cntDebet += 1
                             outRecStr = outRecStr & GetCorrInfo(outRec.b, "Получатель: ")
                         Else
-                            sumass += outRec.SPLAT
-                            cntAss += 1
+                            sumCredit += outRec.SPLAT
+                            cntCredit += 1
                             outRecStr = outRecStr & GetCorrInfo(outRec.a, "Плательщик: ")
                         End If
                         If outRec.nalog.IsEmptyF101 = False Then
@@ -367,12 +367,12 @@ Public Class clsSchet
                     End While
                     outRec = Nothing
                     rs.Close()
-                    outRecStr = outRecStr & " Всего " + L_DOC + "ов " & cntMat + cntAss & ": из них списано " & cntMat & ", поступило " & cntAss & vbNewLine
+                    outRecStr = outRecStr & " Всего " + L_DOC + "ов " & cntDebet + cntCredit & ": из них списано " & cntDebet & ", поступило " & cntCredit & vbNewLine
 
                     ' The listed documents must add up to the stored turnovers. Example: Debet 500
                     ' with listed debits 300 and 150 (sum 450) counts the day as incomplete and
                     ' offers a request instead of printing.
-                    If Debet <> summat Or Credt <> sumass Then
+                    If Debet <> sumDebet Or Credt <> sumCredit Then
                         ss = DateFormat(OperDate)
                         DateBegin = OperDate
                         DateEnd = OperDate
@@ -453,8 +453,8 @@ Public Class clsSchet
         Dim sumIN As Decimal
         Dim outRec As clsPlatd
         Dim rs As DbDataReader
-        Dim cntMat, cntAss As Integer
-        Dim summat, sumass As Decimal
+        Dim cntDebet, cntCredit As Integer
+        Dim sumDebet, sumCredit As Decimal
         Dim vtabr As List(Of VTAB) = Nothing
         Dim VTABstr As VTAB
         Dim ERRMSG As String = "Нарушена структура в отчете"
@@ -477,8 +477,8 @@ Public Class clsSchet
             While rs.Read
                 outRec.FromFields(rs)
                 VTABstr = New VTAB(outRec, NNSCH)
-                sumass += outRec.SPLAT
-                cntAss += 1
+                sumCredit += outRec.SPLAT
+                cntCredit += 1
                 vtabr.Add(VTABstr)
             End While
             rs.Close()
@@ -486,8 +486,8 @@ Public Class clsSchet
             While rs.Read
                 outRec.FromFields(rs)
                 VTABstr = New VTAB(outRec, NNSCH)
-                summat += outRec.SPLAT
-                cntMat += 1
+                sumDebet += outRec.SPLAT
+                cntDebet += 1
                 vtabr.Add(VTABstr)
             End While
             rs.Close()
@@ -527,7 +527,7 @@ Public Class clsSchet
                 End If
                 ' The same reconciliation as in PrintLS: a mismatch between listed and stored
                 ' turnovers sends the user to the request prompt instead of the report.
-                If Debet <> summat Or Credt <> sumass Then
+                If Debet <> sumDebet Or Credt <> sumCredit Then
                     ss = DateFormat(OperDate)
                     DateBegin = OperDate
                     DateEnd = OperDate
@@ -546,7 +546,7 @@ Public Class clsSchet
                     repFRX.SetParameterValue("OSUMA", ShowCurrency(Me.OutOst, Len("### ### ### ##0.00")).Replace(",", "."))
                     repFRX.SetParameterValue("OSUMP", " ")
                 End If
-                outost = "Всего " + L_DOC + "ов - " & cntMat + cntAss & ": из них списано - " & cntMat & ", поступило - " & cntAss
+                outost = "Всего " + L_DOC + "ов - " & cntDebet + cntCredit & ": из них списано - " & cntDebet & ", поступило - " & cntCredit
                 repFRX.SetParameterValue("CNT", outost)
 
             End If

@@ -403,9 +403,9 @@ finb:
         sumTZ = 0
         sumZ = 0
         PrepareSend = G_STATUS_EDIT.GB_SE_CANCEL
-        Dim kbdus As New StringBuilder(String.Empty)
+        Dim sbLine As New StringBuilder(String.Empty)
         ' This 160-dash line is the separator used in the summary text.
-        Dim crcmd As String = kbdus.Append("-"c, 160).ToString()
+        Dim sLine As String = sbLine.Append("-"c, 160).ToString()
         Dim sc As New StringCollection
         Dim y As Object
         Dim PD As clsPlatd
@@ -436,7 +436,7 @@ finb:
             isNotDocs = True
             If .Platd.Count > 0 Then
                 isNotDocs = False
-                Messg = "  " & InfoDocTXT(Nothing, "B") & vbCrLf & crcmd & vbCrLf & vbCrLf
+                Messg = "  " & InfoDocTXT(Nothing, "B") & vbCrLf & sLine & vbCrLf & vbCrLf
                 Dim nd As Short
                 nd = 0
                 y = .Platd.Dictionary.GetEnumerator
@@ -448,7 +448,7 @@ finb:
                     End If
                     sumTZ += PD.SPLAT
                 Next
-                Messg = Messg & vbCrLf & crcmd & vbCrLf & "Для отправки в " & L_BANK & " готово:  док-тов " & req.Platd.Count & ", на сумму " & ShowCurrency(sumTZ, 0) & vbCrLf & "По кнопке <Подготовить> эти " & L_DOC & "ы будут упакованы в " & L_MSG & "ие и " & L_PODP & "аны " & L_ECP & "."
+                Messg = Messg & vbCrLf & sLine & vbCrLf & "Для отправки в " & L_BANK & " готово:  док-тов " & req.Platd.Count & ", на сумму " & ShowCurrency(sumTZ, 0) & vbCrLf & "По кнопке <Подготовить> эти " & L_DOC & "ы будут упакованы в " & L_MSG & "ие и " & L_PODP & "аны " & L_ECP & "."
 
                 If ShowText(Messg, "Список " & L_DOC & "ов, подготовленных для отправки в " & L_BANK, True, "Подготовить", "Отмена") Then
                     Dim PemMsg As New clsMessage
@@ -573,11 +573,11 @@ finb:
 ' From here Not_Signed holds only the selected, eligible documents, not the whole period.
 lecdoc:     Not_Signed = Signed
             isNotDocs = True
-            Dim messggg As StringBuilder = New StringBuilder(String.Empty)
-            Dim crcmd As String = messggg.Append("-"c, 160).ToString()
+            Dim sbLine As StringBuilder = New StringBuilder(String.Empty)
+            Dim sLine As String = sbLine.Append("-"c, 160).ToString()
             If Not_Signed.Count > 0 Then
                 isNotDocs = False
-                Dim Messg As String = "  " & InfoDocTXT(Nothing, "B") & vbCrLf & crcmd & vbCrLf & vbCrLf
+                Dim Messg As String = "  " & InfoDocTXT(Nothing, "B") & vbCrLf & sLine & vbCrLf & vbCrLf
                 Dim nd As Short
                 nd = 0
                 For Each PD In Not_Signed.GetSortedByDPlatNPlatDocs
@@ -588,7 +588,7 @@ lecdoc:     Not_Signed = Signed
                     End If
                     sumTZ += PD.SPLAT
                 Next
-                Messg = Messg & vbCrLf & crcmd & vbCrLf & _
+                Messg = Messg & vbCrLf & sLine & vbCrLf & _
                 "Для подписывания готово:  док-тов " & Not_Signed.Count & ", на сумму " & ShowCurrency(sumTZ, 0) & vbCrLf & _
                 "По кнопке <Подписать> эти " & L_DOC & "ы будут подписаны."
                 If ShowText(Messg, "Список " & L_DOC & "ов, подготовленных для подписывания", True, "Подписать", "Отмена") Then
@@ -917,7 +917,7 @@ lecdoc:     Not_Signed = Signed
                     ClientUS.GetRSCHList(cSch, False)
                 End If
 
-                Dim fstr128 As New List(Of String)
+                Dim writtenDocs As New List(Of String)
                 ' The file header is built from the first account only.
                 sOutTextAll = clPD1C.Set1CHeader(cSch(0), DateBegin, DateEnd, Not forOutSchet)
                 For n_sch As Integer = 0 To cSch.Length - 1
@@ -942,8 +942,8 @@ lecdoc:     Not_Signed = Signed
                                 ' that touches two of the listed accounts is written once, under
                                 ' the first of them.
                                 Dim hashCode As String = ((PD.NPLAT & PD.OperDate.ToShortDateString & PD.SPLAT.ToString & PD.a.RSCH).GetHashCode).ToString
-                                If Not fstr128.Contains(hashCode) Then
-                                    fstr128.Add(hashCode)
+                                If Not writtenDocs.Contains(hashCode) Then
+                                    writtenDocs.Add(hashCode)
                                     ks2 += 1
                                     tmpStr = tmpStr & clPD1C.Doc2Str1C(PD)
                                     sInfo = sInfo & InfoDocTXT(PD) & vbCrLf
@@ -955,8 +955,8 @@ lecdoc:     Not_Signed = Signed
                             PD = CType(Ch0.Value, clsPlatd)
                             If PD.a.RSCH = cSch(n_sch) Or PD.b.RSCH = cSch(n_sch) Then
                                 Dim hashCode As String = ((PD.NPLAT & PD.OperDate.ToShortDateString & PD.SPLAT.ToString & PD.a.RSCH).GetHashCode).ToString
-                                If Not fstr128.Contains(hashCode) Then
-                                    fstr128.Add(hashCode)
+                                If Not writtenDocs.Contains(hashCode) Then
+                                    writtenDocs.Add(hashCode)
                                     ks2 += 1
                                     tmpStr = tmpStr & clPD1C.Doc2Str1C(PD)
                                     sInfo = sInfo & InfoDocTXT(PD) & vbCrLf
@@ -1024,8 +1024,8 @@ lecdoc:     Not_Signed = Signed
         End If
 
         sb = New StringBuilder(String.Empty)
-        Dim crcmd As String = sb.Append("-"c, 82).ToString()
-        sInfo = "Экспорт " & L_DOC & "ов в файл: " & sFile & vbCrLf & vbCrLf & sPeriod & vbCrLf & vbCrLf & crcmd & vbCrLf & InfoDocTXT(Nothing) & vbCrLf & crcmd & vbCrLf & sInfo & vbCrLf & "Записано (+) " & L_DOC & "ов: " & ks2 & "."
+        Dim sLine As String = sb.Append("-"c, 82).ToString()
+        sInfo = "Экспорт " & L_DOC & "ов в файл: " & sFile & vbCrLf & vbCrLf & sPeriod & vbCrLf & vbCrLf & sLine & vbCrLf & InfoDocTXT(Nothing) & vbCrLf & sLine & vbCrLf & sInfo & vbCrLf & "Записано (+) " & L_DOC & "ов: " & ks2 & "."
 
         If Not flagModeIsAuto Then
             ShowText(sInfo, "Экспорт " & L_PLAT & "ных " & L_DOC & "ов", False, "", "OK")
@@ -1437,7 +1437,7 @@ finb:
     End Function
     Private Function InfoImport(ByVal sFormat As String, ByVal sListDocs As String, ByVal sName As String, ByVal sErr As String, ByVal iAll As Integer, ByVal iAdd As Integer, ByVal iUpd As Integer, ByVal iNotUpd As Integer, ByVal nSign As Integer, ByVal nSave As Integer) As String
         Dim sb As New StringBuilder(String.Empty)
-        Dim Crok As String = sb.Append("-"c, 105).ToString()
+        Dim sLine As String = sb.Append("-"c, 105).ToString()
         Dim sAll, sRes As String
         sRes = ""
         If iAdd > 0 Then
@@ -1447,7 +1447,7 @@ finb:
             End If
             sRes = vbTab & "( " & sRes & " )"
         End If
-        sAll = "Импорт " & L_DOC & "ов из файла формата  " & Chr(34) & sFormat & Chr(34) & ": <<" & sName & ">>" & vbCrLf & Crok & vbCrLf & InfoDocTXT(, "b", True) & vbCrLf & Crok & vbCrLf & sListDocs & vbCrLf & Crok & vbCrLf & _
+        sAll = "Импорт " & L_DOC & "ов из файла формата  " & Chr(34) & sFormat & Chr(34) & ": <<" & sName & ">>" & vbCrLf & sLine & vbCrLf & InfoDocTXT(, "b", True) & vbCrLf & sLine & vbCrLf & sListDocs & vbCrLf & sLine & vbCrLf & _
         getFixStr("Всего " & L_DOC & "ов: ", 25, True) & iAll & vbCrLf & _
         getFixStr("из них добавлено (+): ", 25, True) & iAdd & sRes & IIf(iUpd > 0, vbCrLf & getFixStr("заменено (=): ", 25, True) & iUpd, "") & IIf(iNotUpd > 0, vbCrLf & getFixStr("не заменено (~): ", 25, True) & iNotUpd, "") & IIf(iAll - iAdd - iUpd - iNotUpd > 0, vbCrLf & getFixStr("отвергнуто ( ): ", 25, True) & iAll - iAdd - iUpd - iNotUpd, "")
 

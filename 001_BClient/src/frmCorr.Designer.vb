@@ -21,7 +21,7 @@ Partial Class frmCorr
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmCorr))
-        Me.lvс = New System.Windows.Forms.ListView
+        Me.lvCorr = New System.Windows.Forms.ListView
         Me.rsch = New System.Windows.Forms.ColumnHeader
         Me.al = New System.Windows.Forms.ColumnHeader
         Me.cname = New System.Windows.Forms.ColumnHeader
@@ -46,21 +46,21 @@ Partial Class frmCorr
         Me.GroupBox1.SuspendLayout()
         Me.SuspendLayout()
         '
-        'lvс
+        'lvCorr
         '
-        Me.lvс.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvCorr.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.lvс.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.rsch, Me.al, Me.cname, Me.inn, Me.kpp, Me.idbank})
-        Me.lvс.ContextMenuStrip = Me.bmenu
-        Me.lvс.FullRowSelect = True
-        Me.lvс.HideSelection = False
-        Me.lvс.Location = New System.Drawing.Point(0, 1)
-        Me.lvс.Name = "lvс"
-        Me.lvс.Size = New System.Drawing.Size(748, 365)
-        Me.lvс.TabIndex = 2
-        Me.lvс.UseCompatibleStateImageBehavior = False
-        Me.lvс.View = System.Windows.Forms.View.Details
+        Me.lvCorr.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.rsch, Me.al, Me.cname, Me.inn, Me.kpp, Me.idbank})
+        Me.lvCorr.ContextMenuStrip = Me.bmenu
+        Me.lvCorr.FullRowSelect = True
+        Me.lvCorr.HideSelection = False
+        Me.lvCorr.Location = New System.Drawing.Point(0, 1)
+        Me.lvCorr.Name = "lvCorr"
+        Me.lvCorr.Size = New System.Drawing.Size(748, 365)
+        Me.lvCorr.TabIndex = 2
+        Me.lvCorr.UseCompatibleStateImageBehavior = False
+        Me.lvCorr.View = System.Windows.Forms.View.Details
         '
         'rsch
         '
@@ -212,7 +212,7 @@ Partial Class frmCorr
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnExit
         Me.ClientSize = New System.Drawing.Size(760, 488)
-        Me.Controls.Add(Me.lvс)
+        Me.Controls.Add(Me.lvCorr)
         Me.Controls.Add(Me.txtAlias)
         Me.Controls.Add(Me.btnExit)
         Me.Controls.Add(Me.lbBank)
@@ -227,7 +227,7 @@ Partial Class frmCorr
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents lvс As System.Windows.Forms.ListView
+    Friend WithEvents lvCorr As System.Windows.Forms.ListView
     Friend WithEvents rsch As System.Windows.Forms.ColumnHeader
     Friend WithEvents al As System.Windows.Forms.ColumnHeader
     Friend WithEvents cname As System.Windows.Forms.ColumnHeader

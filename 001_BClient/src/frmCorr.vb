@@ -38,7 +38,7 @@ Public Class frmCorr
             dr = db.dbSelect("select * from corresp order by corrsch", True)
         End If
 
-        Me.lvс.Items.Clear()
+        Me.lvCorr.Items.Clear()
         If Not dr.IsClosed Then
             If dr.HasRows Then
 
@@ -47,7 +47,7 @@ Public Class frmCorr
                     ' Sub-item order here (0 account, 1 alias, 2 name, 3 INN, 4 KPP, 5 bank id) is
                     ' the order getCorr reads back by index, so both must change together.
                     If cc.FromFieldsWithoutBank(dr, True) Then
-                        li = lvс.Items.Add(cc.RSCH)
+                        li = lvCorr.Items.Add(cc.RSCH)
                         li.Tag = cc.IDCorr
                         li.SubItems.Add(cc._alias)
                         li.SubItems.Add(cc.Name)
@@ -57,15 +57,15 @@ Public Class frmCorr
                     End If
                 End While
 
-                ' Column types are judged from the last row added. lvс_ColumnClick sorts a column
+                ' Column types are judged from the last row added. lvCorr_ColumnClick sorts a column
                 ' only if its Tag parses as a Short.
-                For i = 0 To lvс.Columns.Count - 1
+                For i = 0 To lvCorr.Columns.Count - 1
                     txtColumn = IIf(i = 0, li.Text, li.SubItems(i).Text)
-                    SetTypeColumn(lvс.Columns(i), txtColumn)
+                    SetTypeColumn(lvCorr.Columns(i), txtColumn)
                 Next
             End If
         End If
-        Me.Text = "Справочник контрагентов. Всего записей - " & lvс.Items.Count.ToString
+        Me.Text = "Справочник контрагентов. Всего записей - " & lvCorr.Items.Count.ToString
         lbBank.Text = ""
         If li.ListView IsNot Nothing Then li.ListView.EndUpdate()
     End Sub
@@ -94,10 +94,10 @@ Public Class frmCorr
         End If
     End Sub
     Private Function IsSelect(Optional ByVal idx As Int32 = 0) As Boolean
-        If lvс.SelectedItems.Count < 1 Then
+        If lvCorr.SelectedItems.Count < 1 Then
             Return False
         Else
-            Return getCorr(lvс.SelectedItems(idx))
+            Return getCorr(lvCorr.SelectedItems(idx))
         End If
     End Function
     Private Function getCorr(ByVal li As ListViewItem) As Boolean
@@ -125,14 +125,14 @@ Public Class frmCorr
         Dim sField As String
         Dim sId As String
         IsDelete = False
-        If lvс.SelectedItems.Count < 1 Then Exit Function
+        If lvCorr.SelectedItems.Count < 1 Then Exit Function
         If MessageBox.Show("Удалить выбранных контрагентов из списка ?", "Уверены", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then Exit Function
         sSql = "delete from corresp"
         sField = " where corrid in ("
         sId = ""
         ' IsSelect(i) reloads m_corr for each selected row. Ids 5 and 9 give "delete from corresp
         ' where corrid in (5,9)".
-        For i As Integer = 0 To lvс.SelectedItems.Count - 1
+        For i As Integer = 0 To lvCorr.SelectedItems.Count - 1
             If IsSelect(i) Then
                 If i > 0 And sId.Length > 0 Then sId = sId & ","
                 sId = sId & m_idCorr.ToString
@@ -154,8 +154,8 @@ Public Class frmCorr
         IsSave = False
         ' getCorr overwrites m_corr and m_idCorr for every row. Each line is BIC|KSCH|bank
         ' name|city|account|name|INN|KPP|alias| followed by CRLF.
-        For i = 0 To lvс.Items.Count - 1
-            If getCorr(lvс.Items(i)) Then
+        For i = 0 To lvCorr.Items.Count - 1
+            If getCorr(lvCorr.Items(i)) Then
                 txtSave = txtSave & m_corr.Bank.BIC & delim & m_corr.Bank.KSCH & delim & m_corr.Bank.Name & delim & m_corr.Bank.City & delim _
                 & m_corr.RSCH & delim & m_corr.Name & delim & m_corr.INN & delim & m_corr.KPP & delim & m_corr._alias & delim & vbCrLf
             End If
@@ -166,7 +166,7 @@ Public Class frmCorr
         ' export is kept.
         MoveFile(fName & fExt, fName & "_" & di.ToShortDateString & fExt, True)
         If SaveTextToFile(txtSave, fName & fExt) Then
-            MessageBox.Show("Список из " & lvс.Items.Count.ToString & " контрагентов сохранен в файл " & CORRESP_FILE_NAME & fExt, "Выгрузка списка", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show("Список из " & lvCorr.Items.Count.ToString & " контрагентов сохранен в файл " & CORRESP_FILE_NAME & fExt, "Выгрузка списка", MessageBoxButtons.OK, MessageBoxIcon.Information)
             IsSave = True
         End If
     End Function
@@ -183,13 +183,13 @@ Public Class frmCorr
         Dim li As ListViewItem
         IsSearch = False
         Try
-            If lvс.Items.Count < 1 Or txSearch.Text.Length < 1 Then Exit Function
+            If lvCorr.Items.Count < 1 Or txSearch.Text.Length < 1 Then Exit Function
             ' This is a prefix match on the item text or any sub-item, starting at index 0.
-            li = lvс.FindItemWithText(txSearch.Text, True, 0, True)
+            li = lvCorr.FindItemWithText(txSearch.Text, True, 0, True)
             ' Selection is cleared before the result is checked, so a miss leaves no row selected.
-            lvс.SelectedItems.Clear()
+            lvCorr.SelectedItems.Clear()
             If Not li Is Nothing Then
-                lvс.TopItem = li
+                lvCorr.TopItem = li
                 li.Selected = True
                 li.Focused = True
                 IsSearch = True
@@ -217,17 +217,17 @@ Public Class frmCorr
         Dim x As Integer
         IsStartAlias = False
         ' The inline editor works only with exactly one selected row.
-        If Me.lvс.SelectedItems.Count = 0 Or Me.lvс.SelectedItems.Count > 1 Then Exit Function
-        m_li = Me.lvс.SelectedItems(0)
+        If Me.lvCorr.SelectedItems.Count = 0 Or Me.lvCorr.SelectedItems.Count > 1 Then Exit Function
+        m_li = Me.lvCorr.SelectedItems(0)
         ' The box is placed at the left edge of column 1 (the alias column), on the row's Y.
-        x = lvс.Columns(0).Width
+        x = lvCorr.Columns(0).Width
         y = m_li.Position.Y
         getCorr(m_li)
         ' The snapshot in m_corrA fixes which row is updated, even if selection events refill
         ' m_corr during editing.
         m_corrA.FromCorr(m_corr)
         txtAlias.Location = New Point(x, y)
-        txtAlias.Width = lvс.Columns(1).Width
+        txtAlias.Width = lvCorr.Columns(1).Width
         txtAlias.Text = m_li.SubItems(1).Text
         txtAlias.Visible = True
         txtAlias.BringToFront()
@@ -268,20 +268,20 @@ Public Class frmCorr
         IsExit(True)
     End Sub
 
-    Private Sub lvс_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvс.ColumnClick
+    Private Sub lvCorr_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvCorr.ColumnClick
         Dim colType As Short
         If Short.TryParse("" & CType(sender, ListView).Columns(e.Column).Tag, colType) Then
-            lvс.ListViewItemSorter = New ListViewItemComparer(e.Column, colType)
+            lvCorr.ListViewItemSorter = New ListViewItemComparer(e.Column, colType)
             ' Direction toggles on every click, whichever column is clicked.
-            lvс.Sorting = IIf(lvс.Sorting = System.Windows.Forms.SortOrder.Ascending, System.Windows.Forms.SortOrder.Descending, System.Windows.Forms.SortOrder.Ascending)
-            lvс.BeginUpdate()
+            lvCorr.Sorting = IIf(lvCorr.Sorting = System.Windows.Forms.SortOrder.Ascending, System.Windows.Forms.SortOrder.Descending, System.Windows.Forms.SortOrder.Ascending)
+            lvCorr.BeginUpdate()
             Application.DoEvents()
-            lvс.Sort()
-            lvс.EndUpdate()
+            lvCorr.Sort()
+            lvCorr.EndUpdate()
         End If
     End Sub
 
-    Private Sub lvс_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvс.DoubleClick
+    Private Sub lvCorr_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvCorr.DoubleClick
         IsExit()
     End Sub
 
@@ -300,7 +300,7 @@ Public Class frmCorr
     ''' m_isCheckKey stops the next KeyPress from adding this key's character to the search text.
     ''' Numpad + turns on the filter, numpad - turns it off, and Ctrl+Backspace clears the search.
     ''' </summary>
-    Private Sub lvс_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvс.KeyDown
+    Private Sub lvCorr_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvCorr.KeyDown
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Add
                 chFind.Checked = True
@@ -322,7 +322,7 @@ Public Class frmCorr
     ''' Typing in the list forwards characters to txSearch, whose TextChanged then searches or
     ''' filters. Enter picks the row and Backspace removes the last character.
     ''' </summary>
-    Private Sub lvс_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles lvс.KeyPress, chFind.KeyPress, Me.KeyPress
+    Private Sub lvCorr_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles lvCorr.KeyPress, chFind.KeyPress, Me.KeyPress
         Select Case Strings.Asc(e.KeyChar)
             Case 13
                 IsExit()
@@ -336,16 +336,16 @@ Public Class frmCorr
         ' The flag covers one key press only.
         m_isCheckKey = False
     End Sub
-    Private Sub lvс_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvс.KeyUp, chFind.KeyUp, Me.KeyUp
+    Private Sub lvCorr_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvCorr.KeyUp, chFind.KeyUp, Me.KeyUp
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Delete
                 IsDelete()
         End Select
     End Sub
 
-    Private Sub lvс_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvс.SelectedIndexChanged
+    Private Sub lvCorr_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvCorr.SelectedIndexChanged
         ' With several rows selected, m_corr and the bank label keep their previous values.
-        If lvс.SelectedItems.Count > 1 Then Return
+        If lvCorr.SelectedItems.Count > 1 Then Return
         If IsSelect() Then
             lbBank.Text = m_corr.Bank.BIC & ", " & m_corr.Bank.GetBankName
             If cbanks.isLocalBankDeleted(m_corr.Bank) Then
@@ -378,7 +378,7 @@ Public Class frmCorr
     Private Sub txSearch_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txSearch.KeyPress
         Select Case Strings.Asc(e.KeyChar)
             Case 13
-                lvс.Focus()
+                lvCorr.Focus()
         End Select
     End Sub
     ''' <summary>
@@ -394,7 +394,7 @@ Public Class frmCorr
                 FillList(txSearch.Text)
             Else
                 If IsSearch() = False Then
-                    If lvс.Items.Count < 1 Then
+                    If lvCorr.Items.Count < 1 Then
                         ' refresh list
                         FillList()
                     End If

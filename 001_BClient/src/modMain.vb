@@ -125,7 +125,7 @@ Partial Module modMain
             Exit Sub
         End If
         Directory.SetCurrentDirectory(pathWork)
-        Dim ircro As Boolean
+        Dim isLoggedIn As Boolean
         GetParams()
         'проверяем обновление(если было)
         If isUpdate(False) Then
@@ -144,19 +144,19 @@ Partial Module modMain
 
         Zlib_Initialize()
         ' At most two login attempts. When TryEnter(i) fails, the second index is tried. The first
-        ' success ends the loop. If both fail, ircro stays False and the program ends.
+        ' success ends the loop. If both fail, isLoggedIn stays False and the program ends.
         For i As Int16 = 0 To 1
             If Not TryEnter(i) Then Continue For
             If flagModeIsAuto Then
-                ircro = ClientUS.GetFromDB(GetClientPasswordAuto(autoNumClient, psw))
+                isLoggedIn = ClientUS.GetFromDB(GetClientPasswordAuto(autoNumClient, psw))
             Else
                 Dim iIDCld As Integer
                 iIDCld = GetClientPassword("", "")
-                If iIDCld > 0 Then ircro = ClientUS.GetFromDB(iIDCld)
+                If iIDCld > 0 Then isLoggedIn = ClientUS.GetFromDB(iIDCld)
             End If
             Exit For
         Next
-        If Not ircro Then
+        If Not isLoggedIn Then
             ' No message box in auto mode, which runs unattended.
             If Not flagModeIsAuto Then MessageBox.Show("Данные не загружены, " + CRLF + myMsgLastUnload,
                                         Uword(L_MSG) + "ие", MessageBoxButtons.OK, MessageBoxIcon.Information)
