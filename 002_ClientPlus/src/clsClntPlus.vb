@@ -429,7 +429,7 @@ Public Class clsClntPlus
             Seans = 2
             ' Phases: 48 = waiting for the hello reply, 49 = waiting for the server's next task,
             ' 50 = closing, 51 = receiving, 52 = sending, 0 = ended.
-            phase = 48
+            phase = PHASE_HELLO
 
             ' The server has 5 seconds to answer HELLO.
             StartTime(5)
@@ -439,7 +439,7 @@ Public Class clsClntPlus
             ' session can resume from its size. Phase 0 means the session already ended, so no
             ' second close event is raised.
             If curState = 3 Then
-                If (phase = 51) Then
+                If (phase = PHASE_RECEIVE) Then
                     IsPhReceive()
                 End If
 
@@ -453,19 +453,19 @@ Public Class clsClntPlus
                         Terminator()
                         Seans = 9
 
-                    Case 50
+                    Case PHASE_BYE
                         Seans = Terminator(True)
 
-                    Case 48
+                    Case PHASE_HELLO
                         Seans = IsPhHello()
 
-                    Case 49
+                    Case PHASE_READY
                         Seans = IsPhReady()
 
-                    Case 52
+                    Case PHASE_SEND
                         Seans = IsPhSend()
 
-                    Case 51
+                    Case PHASE_RECEIVE
                         Seans = IsPhReceive()
 
                 End Select
@@ -480,8 +480,8 @@ Public Class clsClntPlus
 
         Select Case curState
             Case 1 'ЕСТЬ ОТВЕТ от Сервера (Серверу можно отправлять данные)
-                If id_typ <> 49 Then
-                    If id_typ = 50 Then
+                If id_typ <> TYP_READY Then
+                    If id_typ = TYP_BYE Then
                         WriteError(TlgInput.s_tlg)
                     Else
                         WriteError("Ошибка протокола обмена ")
@@ -490,7 +490,7 @@ Public Class clsClntPlus
                     Terminator()
                     Return 9
                 Else
-                    phase = 52
+                    phase = PHASE_SEND
                     phase_Sender = 6
                     fu.exclude = ""
                     Return IsPhSend()
@@ -527,7 +527,7 @@ Public Class clsClntPlus
 
             'Отправляемых файлов нет
             StartTime(10)
-            phase = 49
+            phase = PHASE_READY
             SendReady()
 
         Else  'Процесс передачи файла уже запущен
@@ -553,7 +553,7 @@ Public Class clsClntPlus
                     End If
 
                     Select Case id_typ
-                        Case 52
+                        Case TYP_READYRECEIVE
                             ' Three replies of type 52 are allowed per file. Each one uses up a
                             ' try, including replies that SetStartPosFile rejects.
                             fu.numOpenRetry = fu.numOpenRetry - 1
@@ -589,7 +589,7 @@ Public Class clsClntPlus
                                 End If
                             End If
 
-                        Case 54
+                        Case TYP_OK
                             fu.cnFineSend = fu.cnFineSend + 1
                             ' The block size returns to 400 once more than 75% of the completed
                             ' sends were acknowledged. cnAllSend grows on every send completion in
@@ -614,11 +614,11 @@ Public Class clsClntPlus
                                 Case 3
                                     Return IsReadFile()
                                 Case Else
-                                    phase = 50
+                                    phase = PHASE_BYE
                                     IsPhSend = 15
                                     Exit Function
                             End Select
-                        Case 56
+                        Case TYP_ISERROR
                             Select Case phase_Sender
                                 Case 3, 5
                                     ' Rewinding to last_poz resends the rejected block from its
@@ -631,12 +631,12 @@ Public Class clsClntPlus
                                     fu.buf_len = fu.buf_len / 2
                                     Return IsReadFile()
                                 Case Else
-                                    phase = 50
+                                    phase = PHASE_BYE
                                     IsPhSend = 15
                             End Select
                             Exit Function
                         Case Else      'Ошибка протокола обмена
-                            phase = 50
+                            phase = PHASE_BYE
                             IsPhSend = 15
                             Exit Function
                     End Select
@@ -652,7 +652,7 @@ Public Class clsClntPlus
                 Case Else
                     SendBye()
                     StartTime(1)
-                    phase = 50
+                    phase = PHASE_BYE
             End Select
         End If
 
@@ -701,7 +701,7 @@ Public Class clsClntPlus
                 Else
                     Select Case id_typ 'Задача клиента
 
-                        Case 51
+                        Case TYP_STARTDATA
                             ' Results: -1 = bad announcement, 0 = new file, 1 = resume a partial
                             ' file from IN.TMP, 2 = the file is already complete in IN.
                             Select Case GetStartPosFile()
@@ -726,7 +726,7 @@ Public Class clsClntPlus
                                     ' event without moving a file.
                                     fu.flDuble = True
                             End Select
-                            phase = 51
+                            phase = PHASE_RECEIVE
                             phaseReceive = 4
                             fu.numReadReceive = 3
                             ' The reply carries the name and the 1-based position the server
@@ -734,10 +734,10 @@ Public Class clsClntPlus
                             SendReadyReceive()
                             StartTime(10)
 
-                        Case 50
+                        Case TYP_BYE
                             SendBye()
                             StartTime(1)
-                            phase = 50
+                            phase = PHASE_BYE
                         Case Else
                             Terminator()
                             WriteError("Ошибка протокола обмена : id_typ=" + Str(id_typ) + ", " + GetParamString())
@@ -776,7 +776,7 @@ Public Class clsClntPlus
                 SaveBlockData(True)
             Case 1 'Сеанс передан дальше !
                 Select Case id_typ
-                    Case 53   'Принимаем блок данны
+                    Case TYP_BLOCK   'Принимаем блок данны
                         phaseReceive = 7
                         If GetBlockData() < 0 Then
                             bret = False
@@ -800,7 +800,7 @@ Public Class clsClntPlus
                                         End If
                                     End If
                                     ' Goes back to waiting for the server's next file or its bye.
-                                    phase = 49
+                                    phase = PHASE_READY
                                 End If
                             Else
                                 IsPhReceive = 12
@@ -813,7 +813,7 @@ Public Class clsClntPlus
                             SendNAK()
                         End If
                         StartTime(10)
-                    Case 56
+                    Case TYP_ISERROR
                         If phaseReceive = 4 Then
                             ' The server refused the position, so any partial copy is deleted and
                             ' the file is requested again from the start.
@@ -825,7 +825,7 @@ Public Class clsClntPlus
                             StartTime(10)
                         End If
                     Case Else
-                        phase = 50
+                        phase = PHASE_BYE
                         IsPhReceive = 15
                         Exit Function
                 End Select
@@ -838,7 +838,7 @@ Public Class clsClntPlus
             Case Else
                 SendBye()
                 StartTime(1)
-                phase = 50
+                phase = PHASE_BYE
         End Select
 
     End Function
@@ -881,7 +881,7 @@ Public Class clsClntPlus
         Else
             ' No phase accepts type 153, so a bad frame ends in the protocol-error branch of the
             ' current phase.
-            id_typ = 153
+            id_typ = TYP_ERR
         End If
         DebugLog("[GetInputData]: id_typ = " + id_typ.ToString() + ", num_client=" + ID_Telegramm.ToString() + ", data=((( " + Left(TlgInput.s_tlg, 25))
 
@@ -1016,7 +1016,7 @@ Public Class clsClntPlus
         sModuleVersion = My.Application.Info.Version.Major.ToString() + My.Application.Info.Version.Minor.ToString() +
             My.Application.Info.Version.Build.ToString() + My.Application.Info.Version.Revision.ToString()
         str_out = sModuleVersion + "+" + sProgVersion + "+" + GetOS()
-        StartSend(48)
+        StartSend(TYP_HELLO)
     End Sub
 
     Private Function CheckStatSocket() As Int32
@@ -1074,13 +1074,13 @@ Public Class clsClntPlus
     'Формирует строку Ready
     Private Sub SendReady()
         str_out = ""
-        StartSend(49)
+        StartSend(TYP_READY)
     End Sub
 
     'Формирует строку запроса готовности
     Private Sub SendReadyReceive()
         str_out = fu.name + "+" + fu.cur_poz.ToString.Trim
-        StartSend(52)
+        StartSend(TYP_READYRECEIVE)
     End Sub
 
     'Передает блок с данными
@@ -1094,28 +1094,28 @@ Public Class clsClntPlus
         ' turns them back with the same code page. A 400-byte block makes "B+400+" plus 400
         ' characters, a 417-byte frame, which fits the 1024-byte receive buffer.
         str_out = str_out + "+" + fu.buf_len.ToString.Trim + "+" + System.Text.Encoding.GetEncoding(1251).GetString(fu.bufread)
-        StartSend(53)
+        StartSend(TYP_BLOCK)
     End Sub
 
     'Готовность процесса отправки
     Private Sub SendStartData()
         str_out = fu.name + "+" + fu.size.ToString.Trim
-        StartSend(51)
+        StartSend(TYP_STARTDATA)
     End Sub
 
     Private Sub SendBye()
         str_out = ""
-        StartSend(50)
+        StartSend(TYP_BYE)
     End Sub
 
     Private Sub SendNAK()
         str_out = ""
-        StartSend(56)
+        StartSend(TYP_ISERROR)
     End Sub
 
     Private Sub SendOK()
         str_out = ""
-        StartSend(54)
+        StartSend(TYP_OK)
     End Sub
 
     'Проверяет номер Клиента в телеграмме
