@@ -888,7 +888,7 @@ Public Class clsPlatd
 
                 If Trim(TDOC) = "ОБ" Then
                     ' The number of an "ОБ" document is printed only once Docstat is above 11.
-                    If Docstat > 11 Then
+                    If Docstat > G_STATUS_DOC.GB_D_SENT Then
                         doc.SetParameterValue("NPLAT", NPLAT & vbCrLf)
                     End If
                     Dim tmP() = {""}
@@ -986,7 +986,7 @@ Public Class clsPlatd
                 ' Docstat is 12-14, both Post_Plat and Spis_Plat are past the sentinel, and
                 ' Ucoddoc, Ispolnit and tPlat are filled. The inner checks below therefore always
                 ' pass.
-                If (Docstat >= 12 And Docstat <= 14) And ((Post_Plat > #1/1/1000#) And (Spis_Plat > #1/1/1000#) And (Len(Ucoddoc) > 0 And Len(Ispolnit) > 0 And Len(tPlat) > 0)) Then
+                If (Docstat >= G_STATUS_DOC.GB_D_RECEIVED And Docstat <= G_STATUS_DOC.GB_D_RECEIVEDTY) And ((Post_Plat > #1/1/1000#) And (Spis_Plat > #1/1/1000#) And (Len(Ucoddoc) > 0 And Len(Ispolnit) > 0 And Len(tPlat) > 0)) Then
                     ' дата поступления документа в банк.
                     If Post_Plat > #1/1/1000# Then
                         doc.SetParameterValue("Post_Plat", DateFormat(Post_Plat) & vbCrLf)
@@ -1613,7 +1613,7 @@ Public Class clsPlatd
                         bRet = False
                     End If
                 Case G_STATUS_DOC.GB_D_NO_ERR
-                    If Docstat < 12 And Docstat <> G_STATUS_DOC.GB_D_ERR Then
+                    If Docstat < G_STATUS_DOC.GB_D_RECEIVED And Docstat <> G_STATUS_DOC.GB_D_ERR Then
                     Else
                         bRet = False
                     End If
@@ -1791,7 +1791,7 @@ Public Class clsPlatd
         Dim key As clsKey = Nothing
         If Not IsNothing(pKey) Then key = pKey
         '--------------------------------------------------------------
-        If Not (tmpObj.Docstat >= 12 Or tmpObj.Docstat = G_STATUS_DOC.GB_D_NO_ERR Or tmpObj.Docstat = G_STATUS_DOC.GB_D_CANCEL) Then
+        If Not (tmpObj.Docstat >= G_STATUS_DOC.GB_D_RECEIVED Or tmpObj.Docstat = G_STATUS_DOC.GB_D_NO_ERR Or tmpObj.Docstat = G_STATUS_DOC.GB_D_CANCEL) Then
             ' A fully signed GB_D_SIGN document first loses its client EP signature. With
             ' AddEPAfterEPDop and other signatures still present, the same call goes on to remove
             ' one ordinary signature.

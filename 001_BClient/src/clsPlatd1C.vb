@@ -485,7 +485,7 @@ Public Class clsPlatd1C
             Next
             ' 1000-01-01 marks an unset date. The date on the other side is written with an empty
             ' value.
-            If .Docstat >= 12 Then
+            If .Docstat >= G_STATUS_DOC.GB_D_RECEIVED Then
                 Dim rsch As String = ClientUS.GetRSCH()
                 If IsActive Then
                     s = s & "Дата" & C_POSTUP & "=" & crlf

@@ -1055,7 +1055,7 @@ ende:
                         With PD
                             ' Only documents with a status above 11 are counted. The IsDebet flag
                             ' splits them into outgoing and incoming.
-                            If .Docstat > 11 Then
+                            If .Docstat > G_STATUS_DOC.GB_D_SENT Then
                                 If .IsDebet Then ' "спис":
                                     nd_sp += 1
                                     sumspisan = sumspisan + .SPLAT
@@ -1535,7 +1535,7 @@ finb:
             End If
         Next
         ' Other documents are kept only when Docstat is 12 or above.
-        If pdoc.Docstat < 12 Then
+        If pdoc.Docstat < G_STATUS_DOC.GB_D_RECEIVED Then
             checkInternalClients = False
         End If
     End Function
