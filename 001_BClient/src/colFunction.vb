@@ -165,7 +165,7 @@ Public Class colFunction
                     ' With several rows selected only delete, print, import, export, prepare, sign
                     ' and the two sign-transfer commands may run. Any other command leaves here,
                     ' and the Finally block still returns GB_SE_CANCEL and restores the cursor.
-                    If CommandNo <> 550 And CommandNo <> 600 And CommandNo <> 305 And CommandNo <> 605 And CommandNo <> 830 And CommandNo <> 820 And CommandNo <> 800 And CommandNo <> 810 Then Exit Function
+                    If CommandNo <> CMD_DELETE And CommandNo <> CMD_PRINT And CommandNo <> CMD_IMPORT And CommandNo <> CMD_EXPORT And CommandNo <> CMD_IMPORT_TO_SIGN And CommandNo <> CMD_EXPORT_TO_SIGN And CommandNo <> CMD_PREPARE And CommandNo <> CMD_SIGN Then Exit Function
                 End If
                 fun = CFunctions.SelectedItem
                 FuncObject = fun.FuncObject
@@ -173,9 +173,9 @@ Public Class colFunction
                 indexCURRENT = fun.SelectedIndex
 
                 Select Case CommandNo
-                    Case 300 '"Create"
+                    Case CMD_CREATE '"Create"
                         Status = FuncObject.Create(fun.FuncForm, Nothing, ListView)
-                    Case 310, 311, 312 'если новый сформированный документ
+                    Case CMD_RQ_DOCS_INTERVAL, CMD_RQ_DOCS_DATE_START, CMD_RQ_DOCS_DATE_STOP 'если новый сформированный документ
 
                         Dim dateFrom As DateTime
                         Dim dateTo As DateTime
@@ -184,12 +184,12 @@ Public Class colFunction
                         ' 310 requests the whole filter range. 311 requests only fDateEnd and 312
                         ' only fDateBegin, matching the captions ChangePopupMenu puts on these
                         ' items.
-                        If CommandNo = 310 Then
+                        If CommandNo = CMD_RQ_DOCS_INTERVAL Then
                             'за все даты
                             dateFrom = cFILTER.fDateBegin
                             dateTo = cFILTER.fDateEnd
                         Else
-                            dateFrom = IIf(CommandNo = 311, cFILTER.fDateEnd, cFILTER.fDateBegin)
+                            dateFrom = IIf(CommandNo = CMD_RQ_DOCS_DATE_START, cFILTER.fDateEnd, cFILTER.fDateBegin)
                             dateTo = dateFrom
                         End If
 
@@ -250,14 +250,14 @@ Public Class colFunction
                         End If
                         isExecuteAnyCommand = True
 
-                    Case 500
+                    Case CMD_CLONE
                         Status = FuncObject.Create(fun.FuncForm, fun.SelectedObject, ListView)
 
-                    Case 501, 502, 503, 504 'если выделен запрос на выписку
+                    Case CMD_RQ_SHET_INTERVAL, CMD_RQ_SHET_DATE_STOP, CMD_RQ_SHET_DATE_START, CMD_RQ_DOCS 'если выделен запрос на выписку
                         'если тип документа - запрос выписки
 
                         '*****************************************
-                        If CommandNo = 504 Then
+                        If CommandNo = CMD_RQ_DOCS Then
                             ' Only 504 requests documents. 501 to 503 request turnovers, and 504
                             ' adds turnovers afterwards when opt.ComDocAndSchet is set.
                             FuncObject = New clsRequestPlatd
@@ -279,13 +279,13 @@ Public Class colFunction
                         Dim dateTo As DateTime
 
                         Select Case CommandNo
-                            Case 501
+                            Case CMD_RQ_SHET_INTERVAL
                                 dateFrom = cFILTER.fDateBegin
                                 dateTo = cFILTER.fDateEnd
-                            Case 502
+                            Case CMD_RQ_SHET_DATE_STOP
                                 dateFrom = cFILTER.fDateEnd
                                 dateTo = dateFrom
-                            Case 503, 504
+                            Case CMD_RQ_SHET_DATE_START, CMD_RQ_DOCS
                                 ' 503 and 504 read SelectedObject without a check. ChangePopupMenu
                                 ' enables them only when an object is selected.
                                 dateFrom = fun.SelectedObject.OperDate
@@ -310,7 +310,7 @@ Public Class colFunction
                         Next
 
 
-                        If CommandNo = 504 And opt.ComDocAndSchet Then
+                        If CommandNo = CMD_RQ_DOCS And opt.ComDocAndSchet Then
                             'запрашиваем обороты только если надо
                             FuncObject = Nothing
                             FuncObject = New clsRequestOborot
@@ -327,19 +327,19 @@ Public Class colFunction
                         isExecuteAnyCommand = True
                         '*****************************************
 
-                    Case 510 'если просмотр/изменение
+                    Case CMD_EDIT 'если просмотр/изменение
                         Status = FuncObject.Edit(fun.FuncForm, fun.SelectedObject, ListView)
                         ' Editing counts as an executed command only for the account section, and
                         ' only when it was saved.
                         isExecuteAnyCommand = (Selected = ClientCommonFunctions.funSchet) And Status = G_STATUS_EDIT.GB_SE_SAVE
 
-                    Case 550  'удаление
+                    Case CMD_DELETE  'удаление
                         Status = FuncObject.Delete(fun.SelectedObject, ListView)
 
-                    Case 560       'удаление старых документов(или выписок, или сообщений)
+                    Case CMD_DELETE_OLD       'удаление старых документов(или выписок, или сообщений)
                         Status = FuncObject.DeleteOld(fun.SelectedObject, ListView)
 
-                    Case 600
+                    Case CMD_PRINT
                         '<80>печать акта сверки для выписки
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.Preview(fun.SelectedObject)
@@ -372,41 +372,41 @@ Public Class colFunction
 
                         isExecuteAnyCommand = True
 
-                    Case 601   '<80>печать акта сверки для выписки
+                    Case CMD_PRINT_LS   '<80>печать акта сверки для выписки
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.Preview1(fun.SelectedObject)
                         End If
                         isExecuteAnyCommand = True
 
-                    Case 602 ' <80>печать портфеля документов акта сверки для выписки
+                    Case CMD_PRINT_TAB_LS ' <80>печать портфеля документов акта сверки для выписки
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.Preview2(fun.SelectedObject)
                         End If
                         isExecuteAnyCommand = True
 
 
-                    Case 606        '<80>эх. печать акта сверки для выписки в краткой форме
+                    Case CMD_PRINT_SHORT_LS        '<80>эх. печать акта сверки для выписки в краткой форме
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.PreviewShort(fun.SelectedObject)
                         End If
                         isExecuteAnyCommand = True
 
 
-                    Case 603        '<80>эх. печать акта сверки для выписки в таблице
+                    Case CMD_PRINT_TAB_LS_PERIOD        '<80>эх. печать акта сверки для выписки в таблице
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.Preview4(fun.SelectedObject)
                         End If
                         isExecuteAnyCommand = True
 
 
-                    Case 604        '<80>эх. печать акта сверки для выписки в таблице
+                    Case CMD_PRINT_OBR_PERIOD        '<80>эх. печать акта сверки для выписки в таблице
                         If Not fun.SelectedObject Is Nothing Then
                             Status = FuncObject.Preview5(fun.SelectedObject)
 
                         End If
                         isExecuteAnyCommand = True
 
-                    Case 305       'совсем не формируется (JUST READ FROM FILE !!!)
+                    Case CMD_IMPORT       'совсем не формируется (JUST READ FROM FILE !!!)
                         If TypeOf FuncObject Is colPlatd Then
                             Status = FuncObject.Import(ListView)
                             ' After an import the first document becomes the current index.
@@ -415,7 +415,7 @@ Public Class colFunction
                             MessageBox.Show("Эта функция работает только со списком " + L_DOC + "ов", "Информация", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
 
-                    Case 605
+                    Case CMD_EXPORT
                         If TypeOf FuncObject Is colPlatd Then
                             Dim listNPLAT As New List(Of String)
                             For Each lvItem As ListViewItem In ListView.Items
@@ -427,7 +427,7 @@ Public Class colFunction
                         End If
 
 
-                    Case 830
+                    Case CMD_IMPORT_TO_SIGN
 
                         If TypeOf FuncObject Is colPlatd Then
                             Status = FuncObject.Import(ListView, True)
@@ -437,7 +437,7 @@ Public Class colFunction
                         End If
 
 
-                    Case 820
+                    Case CMD_EXPORT_TO_SIGN
                         If TypeOf FuncObject Is colPlatd Then
                             Dim listNPLAT As New List(Of String)
                             If ListView.SelectedItems.Count > 0 Then
@@ -455,7 +455,7 @@ Public Class colFunction
                         End If
 
 
-                    Case 800
+                    Case CMD_PREPARE
                         If TypeOf FuncObject Is colPlatd Then
                             Dim bNotSelectedWarning As Boolean
                             Status = FuncObject.PrepareSend(ClientUS, ListView, bNotSelectedWarning)
@@ -463,7 +463,7 @@ Public Class colFunction
                                 Call MessageBox.Show("В списке отсутствуют " + L_DOC + "ы со статусом - """ + GetFullStr(G_STATUS_DOC.GB_D_SIGN, "Docstat") + """", "Информация", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         End If
-                    Case 810
+                    Case CMD_SIGN
 
                         If TypeOf FuncObject Is colPlatd Then
                             Dim bNotSelectedWarning As Boolean
@@ -475,7 +475,7 @@ Public Class colFunction
                                 End If
                             End With
                         End If
-                    Case 777
+                    Case CMD_CREA_MSG_ABORT_DOC
                         If Not (fun.SelectedObject Is Nothing) Then
 
                             With CType(fun.SelectedObject, clsPlatd)
@@ -520,7 +520,7 @@ Public Class colFunction
                     ' A recall (777) always starts a session at once. Other commands start one
                     ' only when the option asks for it, and only if they set isExecuteAnyCommand
                     ' and did not return cancel.
-                    If opt.StartNowForNewMessage Or (CommandNo = 777) Then
+                    If opt.StartNowForNewMessage Or (CommandNo = CMD_CREA_MSG_ABORT_DOC) Then
                         Call StartSeans()
                     End If
 
@@ -555,14 +555,14 @@ Public Class colFunction
                 Dim sPopUpDocsVP As String = sPopUpDocs & IIf(opt.ComDocAndSchet, " и " & sPopUpVP & "и", "") & " за "
                 ' 310 and 312 are disabled for a single-day filter because 311 already covers that
                 ' day.
-                Call SetMenuItemText(Selected, 310, sPopUpDocs & " с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), (FILTER.fDateBegin <> FILTER.fDateEnd))
-                Call SetMenuItemText(Selected, 311, sPopUpDocsVP & ShowDate(FILTER.fDateEnd), True)
+                Call SetMenuItemText(Selected, CMD_RQ_DOCS_INTERVAL, sPopUpDocs & " с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), (FILTER.fDateBegin <> FILTER.fDateEnd))
+                Call SetMenuItemText(Selected, CMD_RQ_DOCS_DATE_START, sPopUpDocsVP & ShowDate(FILTER.fDateEnd), True)
 
-                Call SetMenuItemText(Selected, 312, sPopUpDocsVP & ShowDate(FILTER.fDateBegin), (FILTER.fDateBegin <> FILTER.fDateEnd))
+                Call SetMenuItemText(Selected, CMD_RQ_DOCS_DATE_STOP, sPopUpDocsVP & ShowDate(FILTER.fDateBegin), (FILTER.fDateBegin <> FILTER.fDateEnd))
 
-                Call SetMenuItemText(Selected, 300, "", True)
-                Call SetMenuItemText(Selected, 500, "", isNoGroup)
-                Call SetMenuItemText(Selected, 510, "", isNoGroup)
+                Call SetMenuItemText(Selected, CMD_CREATE, "", True)
+                Call SetMenuItemText(Selected, CMD_CLONE, "", isNoGroup)
+                Call SetMenuItemText(Selected, CMD_EDIT, "", isNoGroup)
 
                 Dim dt As Object
                 Dim isEnable As Boolean
@@ -581,7 +581,7 @@ Public Class colFunction
                 Else
                     isEnable = False
                 End If
-                Call SetMenuItemText(Selected, 777, "", isEnable)
+                Call SetMenuItemText(Selected, CMD_CREA_MSG_ABORT_DOC, "", isEnable)
 
 
             Case ClientCommonFunctions.funSchet
@@ -591,19 +591,19 @@ Public Class colFunction
                 ' Tabular and turnover printing are disabled for a single-day range. Request 501
                 ' stays enabled.
                 If FILTER.fDateBegin = FILTER.fDateEnd Then
-                    Call SetMenuItemText(Selected, 501, sPopUpRQVP & "и за " & ShowDate(FILTER.fDateBegin), True)
-                    Call SetMenuItemText(Selected, 603, LOC_TAB + LOC_VP + " за " & ShowDate(FILTER.fDateBegin), False)
-                    Call SetMenuItemText(Selected, 604, LOC_OBR + "за " & ShowDate(FILTER.fDateBegin), False)
+                    Call SetMenuItemText(Selected, CMD_RQ_SHET_INTERVAL, sPopUpRQVP & "и за " & ShowDate(FILTER.fDateBegin), True)
+                    Call SetMenuItemText(Selected, CMD_PRINT_TAB_LS_PERIOD, LOC_TAB + LOC_VP + " за " & ShowDate(FILTER.fDateBegin), False)
+                    Call SetMenuItemText(Selected, CMD_PRINT_OBR_PERIOD, LOC_OBR + "за " & ShowDate(FILTER.fDateBegin), False)
                 Else
-                    Call SetMenuItemText(Selected, 501, sPopUpRQVP & "и с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
-                    Call SetMenuItemText(Selected, 603, LOC_TAB + LOC_VP + " с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
-                    Call SetMenuItemText(Selected, 604, LOC_OBR + "с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
+                    Call SetMenuItemText(Selected, CMD_RQ_SHET_INTERVAL, sPopUpRQVP & "и с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
+                    Call SetMenuItemText(Selected, CMD_PRINT_TAB_LS_PERIOD, LOC_TAB + LOC_VP + " с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
+                    Call SetMenuItemText(Selected, CMD_PRINT_OBR_PERIOD, LOC_OBR + "с " & ShowDate(FILTER.fDateBegin) & " по " & ShowDate(FILTER.fDateEnd), True)
                 End If
 
                 Dim dt As Object = Me.Item(Selected).SelectedObject
                 Dim dDate As DateTime
                 If Not (dt Is Nothing) Then
-                    Call SetMenuItemText(Selected, 502, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(FILTER.fDateEnd), True)
+                    Call SetMenuItemText(Selected, CMD_RQ_SHET_DATE_STOP, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(FILTER.fDateEnd), True)
                     dDate = dt.OperDate
                     ' Years before 1994 are treated as no date, and the filter end date is used
                     ' instead.
@@ -613,32 +613,32 @@ Public Class colFunction
 
                     ' 503 is enabled only when its date differs from 502's, to avoid a duplicate
                     ' request.
-                    Call SetMenuItemText(Selected, 503, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(dDate), dDate <> FILTER.fDateEnd)
+                    Call SetMenuItemText(Selected, CMD_RQ_SHET_DATE_START, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(dDate), dDate <> FILTER.fDateEnd)
 
                     Dim sPopUpDocsVP As String = sPopUpDocs & IIf(opt.ComDocAndSchet, " и " & sPopUpVP & "и", "") & " счета за "
 
                     ' Documents cannot be requested for a future date.
-                    Call SetMenuItemText(Selected, 504, sPopUpDocsVP & ShowDate(dDate), dDate <= DateTime.Today)
+                    Call SetMenuItemText(Selected, CMD_RQ_DOCS, sPopUpDocsVP & ShowDate(dDate), dDate <= DateTime.Today)
                 Else
                     ' Without a selected account, a full statement can be requested only when the
                     ' filter names an account.
                     If Len(FILTER.fNSCH) > 0 Then
-                        Call SetMenuItemText(Selected, 502, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(FILTER.fDateEnd), True)
+                        Call SetMenuItemText(Selected, CMD_RQ_SHET_DATE_STOP, LOC_RQ + "полной " + sPopUpVP + "и за " & ShowDate(FILTER.fDateEnd), True)
                     Else
-                        Call SetMenuItemText(Selected, 502, "", False)
+                        Call SetMenuItemText(Selected, CMD_RQ_SHET_DATE_STOP, "", False)
                     End If
-                    Call SetMenuItemText(Selected, 503, "", False)
-                    Call SetMenuItemText(Selected, 504, "", False)
+                    Call SetMenuItemText(Selected, CMD_RQ_SHET_DATE_START, "", False)
+                    Call SetMenuItemText(Selected, CMD_RQ_DOCS, "", False)
 
 
                 End If
                 dt = Nothing
 
             Case ClientCommonFunctions.funMess
-                Call SetMenuItemText(Selected, 300, "", isNoGroup)
-                Call SetMenuItemText(Selected, 500, "", isNoGroup)
+                Call SetMenuItemText(Selected, CMD_CREATE, "", isNoGroup)
+                Call SetMenuItemText(Selected, CMD_CLONE, "", isNoGroup)
 
-                Call SetMenuItemText(Selected, 510, "", isNoGroup)
+                Call SetMenuItemText(Selected, CMD_EDIT, "", isNoGroup)
 
         End Select
 
@@ -680,79 +680,79 @@ Public Class colFunction
     Public Sub SetArrayPopupMenus()
         With Item(ClientCommonFunctions.funSchet)
             .PopupMenu = New ContextMenuStrip
-            .AddPopUpItem(LOC_PRINT, 600)
-            .AddPopUpItem("Расширенная " & LOC_VP, 601)
-            .AddPopUpItem("Табличная " & LOC_VP, 602)
-            .AddPopUpItem("Табличная ", 603)
-            .AddPopUpItem("Обороты ", 604)
-            .AddPopUpItem("Краткая " & LOC_VP, 606)
+            .AddPopUpItem(LOC_PRINT, CMD_PRINT)
+            .AddPopUpItem("Расширенная " & LOC_VP, CMD_PRINT_LS)
+            .AddPopUpItem("Табличная " & LOC_VP, CMD_PRINT_TAB_LS)
+            .AddPopUpItem("Табличная ", CMD_PRINT_TAB_LS_PERIOD)
+            .AddPopUpItem("Обороты ", CMD_PRINT_OBR_PERIOD)
+            .AddPopUpItem("Краткая " & LOC_VP, CMD_PRINT_SHORT_LS)
 
             ' "-" with command 0 is a separator. SetMenuItemText would match it for key 0.
             .AddPopUpItem("-", 0)
 
             ' "+" and the following placeholder captions are replaced by ChangePopupMenu through
             ' SetMenuItemText. Each item's number is the command passed to ExecuteCommand.
-            .AddPopUpItem("+", 501)
-            .AddPopUpItem("сначала", 502)
-            .AddPopUpItem("выберите", 503)
-            .AddPopUpItem("счет", 504)
+            .AddPopUpItem("+", CMD_RQ_SHET_INTERVAL)
+            .AddPopUpItem("сначала", CMD_RQ_SHET_DATE_STOP)
+            .AddPopUpItem("выберите", CMD_RQ_SHET_DATE_START)
+            .AddPopUpItem("счет", CMD_RQ_DOCS)
 
             .AddPopUpItem("-", 0)
 
 
-            .AddPopUpItem(LOC_DELETE, 550)
+            .AddPopUpItem(LOC_DELETE, CMD_DELETE)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_EXCEL, 315)
+            .AddPopUpItem(LOC_EXCEL, CMD_TO_EXCEL)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_COLUMNS, 200)
+            .AddPopUpItem(LOC_COLUMNS, CMD_COLUMNS)
 
         End With
 
         With Item(ClientCommonFunctions.funEvent)
             .PopupMenu = New ContextMenuStrip
 
-            .AddPopUpItem(LOC_EXCEL, 315)
+            .AddPopUpItem(LOC_EXCEL, CMD_TO_EXCEL)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_COLUMNS, 200)
+            .AddPopUpItem(LOC_COLUMNS, CMD_COLUMNS)
         End With
 
         With Item(ClientCommonFunctions.funplatd)
             .PopupMenu = New ContextMenuStrip
 
-            .AddPopUpItem(LOC_CREATE + " новый " + LOC_DOC, 300)
-            .AddPopUpItem(LOC_CREATE + LOC_COPY + LOC_DOC + "а", 500)
-            .AddPopUpItem("Изменить " + LOC_DOC, 510)
-            .AddPopUpItem(LOC_DELETE, 550)
+            .AddPopUpItem(LOC_CREATE + " новый " + LOC_DOC, CMD_CREATE)
+            .AddPopUpItem(LOC_CREATE + LOC_COPY + LOC_DOC + "а", CMD_CLONE)
+            .AddPopUpItem("Изменить " + LOC_DOC, CMD_EDIT)
+            .AddPopUpItem(LOC_DELETE, CMD_DELETE)
 
             .AddPopUpItem("-", 0)
 
 
-            .AddPopUpItem("Подготовить отправку " & LOC_DOC & "ов", 800)
-            .AddPopUpItem("Подписать документы", 810)
+            .AddPopUpItem("Подготовить отправку " & LOC_DOC & "ов", CMD_PREPARE)
+            .AddPopUpItem("Подписать документы", CMD_SIGN)
             .AddPopUpItem("-", 0)
 
-            .AddPopUpItem("+", 310)
-            .AddPopUpItem("+", 311)
-            .AddPopUpItem("+", 312)
+            .AddPopUpItem("+", CMD_RQ_DOCS_INTERVAL)
+            .AddPopUpItem("+", CMD_RQ_DOCS_DATE_START)
+            .AddPopUpItem("+", CMD_RQ_DOCS_DATE_STOP)
 
             .AddPopUpItem("-", 0)
 
 
-            .AddPopUpItem("Передать " + LOC_MSG + "е об отзыве " + LOC_DOC + "а", 777)
+            .AddPopUpItem("Передать " + LOC_MSG + "е об отзыве " + LOC_DOC + "а", CMD_CREA_MSG_ABORT_DOC)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_PRINT, 600)
+            .AddPopUpItem(LOC_PRINT, CMD_PRINT)
 
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_EXCEL, 315)
+            .AddPopUpItem(LOC_EXCEL, CMD_TO_EXCEL)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_COLUMNS, 200)
+            .AddPopUpItem(LOC_COLUMNS, CMD_COLUMNS)
 
             ' Sign-transfer commands 820 and 830 exist only when the client allows more than zero
             ' signatures.
             If ClientUS.MAX_SIGN_DOC > 0 Then
                 .AddPopUpItem("-", 0)
-                .AddPopUpItem("Передать на подпись...", 820)
-                .AddPopUpItem("Принять на подпись...", 830)
+                .AddPopUpItem("Передать на подпись...", CMD_EXPORT_TO_SIGN)
+                .AddPopUpItem("Принять на подпись...", CMD_IMPORT_TO_SIGN)
 
             End If
 
@@ -761,19 +761,19 @@ Public Class colFunction
         With Item(ClientCommonFunctions.funMess)
             .PopupMenu = New ContextMenuStrip
 
-            .AddPopUpItem(LOC_CREATE + " " + LOC_MSG + "е", 300)
-            .AddPopUpItem(LOC_CREATE + LOC_COPY + LOC_MSG + "я", 500)
-            .AddPopUpItem("Просмотр " + LOC_MSG + "я", 510)
-            .AddPopUpItem(LOC_DELETE, 550)
+            .AddPopUpItem(LOC_CREATE + " " + LOC_MSG + "е", CMD_CREATE)
+            .AddPopUpItem(LOC_CREATE + LOC_COPY + LOC_MSG + "я", CMD_CLONE)
+            .AddPopUpItem("Просмотр " + LOC_MSG + "я", CMD_EDIT)
+            .AddPopUpItem(LOC_DELETE, CMD_DELETE)
 
             .AddPopUpItem("-", 0)
 
-            .AddPopUpItem(LOC_PRINT, 600)
+            .AddPopUpItem(LOC_PRINT, CMD_PRINT)
 
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_EXCEL, 315)
+            .AddPopUpItem(LOC_EXCEL, CMD_TO_EXCEL)
             .AddPopUpItem("-", 0)
-            .AddPopUpItem(LOC_COLUMNS, 200)
+            .AddPopUpItem(LOC_COLUMNS, CMD_COLUMNS)
         End With
 
     End Sub
