@@ -94,7 +94,7 @@ Partial Public Class frmOptions
                 Me.btnWarnPathSign.Visible = False
             End If
             lbSignPath.ForeColor = IIf(isErr, Color.Magenta, Color.DodgerBlue)
-            If isErr Then AddWarning(2)
+            If isErr Then AddWarning(WARN_PATH_SKEYS)
             If lvSign.Items.Count > 0 Then
                 ' With no document key path set, the signature boxes are written into pathData
                 ' itself.

@@ -714,9 +714,9 @@ Module modKey
                         ' Warning slot 1 is for encryption keys and slot 2 for sign keys. Slot 0
                         ' is used by chkKeysDates.
                         If Not IsDiskOK(f) Then
-                            AddWarning(IIf(isSignKey, 2, 1))
+                            AddWarning(IIf(isSignKey, WARN_PATH_SKEYS, WARN_PATH_KEYS))
                         Else
-                            DelWarning(IIf(isSignKey, 2, 1))
+                            DelWarning(IIf(isSignKey, WARN_PATH_SKEYS, WARN_PATH_KEYS))
                         End If
                     End If
                     If (f <> temp) Then

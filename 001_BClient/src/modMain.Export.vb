@@ -404,7 +404,7 @@ Partial Module modMain
                 End If
             End If
             id_updater = CreateProcessNoWait(pathWork & NAME_UPDATER, PARAM_AUTO + addparam, "")
-            If id_updater > 0 Then StartTimer(2)
+            If id_updater > 0 Then StartTimer(ITIMER_UPDATE)
         End If
         Return (id_updater > 0)
     End Function
@@ -414,7 +414,7 @@ Partial Module modMain
         If FindTask(id_updater) Then
 
         Else
-            KillTimer(2)
+            KillTimer(ITIMER_UPDATE)
             res = False
             id_updater = 0
             ClientUS.SaveDtUpd()
