@@ -69,8 +69,8 @@ Public Class ListViewItemComparer
         Dim item2 As ListViewItem = CType(y, ListViewItem)
         Try
             ' A row without the sort column sorts below a row that has it.
-            Dim condition1 As Boolean = CType(x, ListViewItem).SubItems.Count > col
-            Dim condition2 As Boolean = CType(y, ListViewItem).SubItems.Count > col
+            Dim condition1 As Boolean = item1.SubItems.Count > col
+            Dim condition2 As Boolean = item2.SubItems.Count > col
 
             If condition1 And condition2 Then
                 ' Any other compare_type leaves iReturn at 0, so the rows count as equal.
