@@ -227,11 +227,10 @@ Public Class clsRequestPlatd
         Dim Msg = ""
         Dim CntUpdatedDoc As Int16 = 0
         Try
-            If docs Is Nothing Then Exit Try
-            Dim CntDocs = docs.Count
-            Dim CntReadedDocs = 0
             Dim klp As Object = Nothing
             If Not docs Is Nothing Then
+                Dim CntDocs = docs.Count
+                Dim CntReadedDocs = 0
                 Dim [Enum] As IDictionaryEnumerator
                 Dim pp As clsPlatd
                 [Enum] = docs.GetEnumerator
