@@ -928,8 +928,6 @@ lecdoc:     Not_Signed = Signed
                     If forOutSchet AndAlso getDetailParamRSchet(DateBegin, cSch(n_sch), InOst, sumDebet, sumCredt, OutOst) Then
                         If InOst + sumDebet + sumCredt + OutOst <> 0 Then
                             strOst = clPD1C.SetSchetBlock(DateBegin, cSch(n_sch), InOst, sumDebet, sumCredt, OutOst) & vbCrLf
-                        Else
-                            strOst = ""
                         End If
                     End If
                     tmpStr = ""
