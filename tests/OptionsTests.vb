@@ -14,6 +14,8 @@ Public Class OptionsTests
         Assert.True(Decompress2(z, back, cnt))
         Assert.Equal(src, back)
         Assert.Equal(src, GetMultiText(SetMultiText(src)))
+        ' Text that packs more than fifty to one, such as a long run of blanks, comes back whole.
+        Assert.Equal(Space(40000), GetMultiText(SetMultiText(Space(40000))))
     End Sub
 
     ' A new clsOptions as the next start makes it.

@@ -291,6 +291,7 @@ Module modZip
         Dim lr As Integer
         lr = 32000 - count
         If lr > 0 Then
+            If start_idx + lr > s_out.Length Then ReDim Preserve s_out(2 * (start_idx + lr))
             Buffer.BlockCopy(s_in, 0, s_out, start_idx, lr)
         End If
         Return lr
