@@ -35,6 +35,9 @@ Public Class OptionsTests
         Assert.DoesNotContain("127.0.0.1", cfg)
         Assert.Equal("127.0.0.1", Started().IPAddress)
         Assert.Equal("электронно", opt.DocVidPlat)
+        ' a change made in the dialog goes into the client's section already in the file
+        opt.DocExitSignDoc = False : opt.SaveOptions()
+        Assert.False(Started().DocExitSignDoc)
         opt.DocNDS = 10 : opt.SaveOptions()
         ' Client.cfg lost: the copy the last save left in BACKUP is taken back
         File.Delete(Dir & "Client.cfg")

@@ -96,6 +96,7 @@ Public Class clsOptions
     Private Const CK_DOCSENDDOCSTOSIGNEMAIL = "_67"
     Private Const CK_DOCSENDDOCSTOSIGNPATH = "_68"
     Private Const CK_SHOWFORMINMESSAGE = "_69"
+    Private Const CK_DOCEXITSIGNDOC = "_70"
 
     Private f As frmOptions
 
@@ -391,6 +392,7 @@ Public Class clsOptions
             .DocAddr = src.DocAddr
 
             .IsPrintPreview = src.IsPrintPreview
+            .DocExitSignDoc = src.DocExitSignDoc
             If Not isNewClient Then .IsViewNoRecievedDocs = src.IsViewNoRecievedDocs
 
             .ProtocolStart = src.ProtocolStart
@@ -1190,6 +1192,7 @@ getout:
             s = s & CK_DOCSENDDOCSTOSIGNEMAIL & "=" & .DocSendDocsToSignEMail.ToString & vbCrLf
             s = s & CK_DOCSENDDOCSTOSIGNPATH & "=" & .DocSendDocsToSignPath.ToString & vbCrLf
             s = s & CK_SHOWFORMINMESSAGE & "=" & .ShowFormInMessage.ToString & vbCrLf
+            s = s & CK_DOCEXITSIGNDOC & "=" & .DocExitSignDoc.ToString & vbCrLf
         End With
         _To = s
     End Function
@@ -1314,6 +1317,10 @@ getout:
             tmp = FindStrParam(aparam, CK_SHOWFORMINMESSAGE, idx)
             If tmp.Length > 0 Then
                 Boolean.TryParse(tmp, .ShowFormInMessage)
+            End If
+            tmp = FindStrParam(aparam, CK_DOCEXITSIGNDOC, idx)
+            If tmp.Length > 0 Then
+                Boolean.TryParse(tmp, .DocExitSignDoc)
             End If
         End With
         _From = idClient > 0
