@@ -76,6 +76,7 @@ Public Class ReportTests
         ' A bank order whose purpose is plain text, not parts split by "¦", shows that text.
         Assert.True(db.dbExec("update platd set tdoc='ОБ' where nplat='91'"))
         Assert.Contains("Возврат аванса", Shown(Sub() c.Preview4(sch)))
+        Assert.Contains("Возврат аванса", Shown(Sub() c.Preview1(sch)))
     End Sub
 
     <Fact>

@@ -356,9 +356,9 @@ Public Class clsSchet
                         outost = GetLongStr(outRec.Nazn, LongStringWidth)
                         If outRec.TDOC = "ОБ" Then
                             ' For "ОБ" documents only the third ¦-separated part of the wrapped
-                            ' purpose is printed. With fewer than three non-empty parts the index
-                            ' throws, and the whole print ends in the error message.
-                            arStr = outost.Split("¦", 3, StringSplitOptions.RemoveEmptyEntries)(2)
+                            ' purpose is printed. With fewer than three non-empty parts the whole
+                            ' wrapped purpose is.
+                            arStr = outost.Split("¦", 3, StringSplitOptions.RemoveEmptyEntries).ElementAtOrDefault(2)
                             If Len(arStr) = 0 Then arStr = outost
                         Else
                             arStr = outost
