@@ -83,4 +83,22 @@ Public Class PlatdTests
             Assert.Contains("1-сохранено", report) ' not signed: the option to sign imported orders is off
         End Using
     End Sub
+
+    ' The bank list an order opens to pick a bank stays a picker when the end of an exchange refreshes it.
+    <Fact>
+    Sub BankListOpenedToPickStaysAPickerWhenRefreshed()
+        Dim deletable As Boolean = True
+        Using New Threading.Timer(Sub()
+                                      For Each f In Windows.Forms.Application.OpenForms.OfType(Of frmBank).ToArray
+                                          f.BeginInvoke(Sub()
+                                                            f.f_update()
+                                                            deletable = f.mnu_Delete.Enabled
+                                                            f.Close()
+                                                        End Sub)
+                                      Next
+                                  End Sub, Nothing, 1000, Threading.Timeout.Infinite)
+            ShowListBanks(ClientUS.idClient)
+        End Using
+        Assert.False(deletable)
+    End Sub
 End Class

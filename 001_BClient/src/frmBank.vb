@@ -261,7 +261,7 @@ Public Class frmBank
     End Sub
 
     Private Sub mnu_refresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_refresh.Click
-        FillData()
+        FillData(If(isReadOnly, ClientUS.idClient, 0))
         FindBank()
     End Sub
 
