@@ -55,6 +55,38 @@ Public Class ExchangeTests
                       End Sub)
     End Function
 
+    ' A line to the server that hands each piece of the server's answers on in two parts, and spoils the check
+    ' byte of the client's nth block once.
+    Private Function NoisyLine(port As Integer, nth As Integer) As Integer
+        Return Listen(Sub(l)
+                          Using c = l.AcceptTcpClient(), s As New TcpClient("127.0.0.1", port)
+                              Dim down As New Thread(Sub()
+                                                         Dim b(1023) As Byte, k = 1
+                                                         Try
+                                                             While k > 0
+                                                                 k = s.GetStream().Read(b, 0, b.Length)
+                                                                 c.GetStream().Write(b, 0, Math.Min(k, 5))
+                                                                 Thread.Sleep(50)
+                                                                 c.GetStream().Write(b, Math.Min(k, 5), k - Math.Min(k, 5))
+                                                             End While
+                                                         Catch
+                                                         End Try
+                                                     End Sub) With {.IsBackground = True}
+                              down.Start()
+                              Dim r As New BinaryReader(c.GetStream()), h = r.ReadBytes(9), n = 0
+                              Try
+                                  While h.Length = 9
+                                      Dim t = r.ReadBytes(BitConverter.ToInt32(h, 5) + 2) ' the text, the check byte and one more
+                                      If h(0) = 53 Then n += 1 : If n = nth Then t(t.Length - 2) = t(t.Length - 2) Xor CByte(1) ' 53: TYP_BLOCK
+                                      s.GetStream().Write(h.Concat(t).ToArray(), 0, 9 + t.Length)
+                                      h = r.ReadBytes(9)
+                                  End While
+                              Catch
+                              End Try
+                          End Using
+                      End Sub)
+    End Function
+
     ' Writes Job.xml as BClient does (none for port 0) and runs ClientPlus's window until it closes by
     ' itself, answering its message boxes, or (with inst) ClientPlus.exe from that install folder as BClient starts
     ' it; returns the Result of Job.xml.end (of the copy it may have restarted).
@@ -153,6 +185,19 @@ Public Class ExchangeTests
         Next
         Run(port)
         Assert.Equal(c, File.ReadAllBytes(data & "IN/c.dat"))
+    End Sub
+
+    ' Answers that arrive in parts still make whole telegrams, and a last data block the server refuses goes again.
+    <Fact>
+    Sub NoisyLineStillCarriesTheFiles()
+        Dim up(599) As Byte, down(299) As Byte ' up: blocks of 400 and 200 bytes, then the end block
+        Call New Random(4).NextBytes(up)
+        Call New Random(5).NextBytes(down)
+        File.WriteAllBytes(data & "OUT/pay.dat", up)
+        File.WriteAllBytes(outbox & "st.dat", down)
+        Run(NoisyLine(Server(), 2))
+        Assert.Equal(up, File.ReadAllBytes(inbox & "pay.dat"))
+        Assert.Equal(down, File.ReadAllBytes(data & "IN/st.dat"))
     End Sub
 
     <Fact>

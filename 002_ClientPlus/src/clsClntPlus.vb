@@ -122,6 +122,7 @@ Public Class clsClntPlus
     Dim str_out As String = ""
     Dim buf_output() As Byte
     Dim buf_input() As Byte
+    Dim cnt_input As Int32 = 0   ' bytes of a telegram gathered in buf_input so far
     Dim TlgInput As New Tlg
     Dim id_typ As Byte
     Dim ID_Client As Int32
@@ -208,6 +209,7 @@ Public Class clsClntPlus
             StopTimer()
             CloseSeans()
             bClose = False
+            cnt_input = 0
             so.workSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             so.workSocket.Connect(ipeServer)
             bret = True
@@ -275,12 +277,17 @@ Public Class clsClntPlus
 
             If bytesRead > 0 Then
                 ' Cкопируем данные в получ.буфер
-                ReDim buf_input(state.buffer.Length)
-                state.buffer.CopyTo(buf_input, 0)
+                ' A telegram may come in parts. They are gathered until the length in its header
+                ' says it is whole: 9 header bytes, the text, the check byte and one byte more.
+                If cnt_input = 0 Then ReDim buf_input(state.buffer.Length)
+                Array.Copy(state.buffer, 0, buf_input, cnt_input, bytesRead)
+                cnt_input += bytesRead
+                If cnt_input >= 9 AndAlso cnt_input >= 11 + BitConverter.ToInt32(buf_input, 5) Then
+                    cnt_input = 0
+                    GetInputData()
 
-                GetInputData()
-
-                bReceive = True
+                    bReceive = True
+                End If
                 ' Get the rest of the data.
                 handler.BeginReceive(state.buffer, 0, StateObject.BUFFER_SIZE, 0, _
                              AddressOf ReceiveCallback, state)
@@ -1475,7 +1482,7 @@ Public Class clsClntPlus
                     .buf_len = 0
                 End If
                 'Достигли конца файла
-                If .fs.Position >= .fs.Length Or dlta < 1 Then
+                If .cur_poz > .fs.Length Or dlta < 1 Then
                     ReadNextFileBlock = 0
                     .flOpen = False
                     .br.Close()

@@ -33,8 +33,8 @@ Public Module BankServer
     End Sub
 
     ' HELLO -> READY (or BYE with the reason); the client's files: STARTDATA name+size -> READYRECEIVE
-    ' name+1, blocks "B|E+count+data" each -> OK; the client's READY; then each outbox file the same way
-    ' the other round; BYE, answered by the client's BYE.
+    ' name+1, blocks "B|E+count+data" each -> OK (ISERROR for one whose check byte is wrong); the
+    ' client's READY; then each outbox file the same way the other round; BYE, answered by the client's BYE.
     Private Sub Seans(s As NetworkStream, inbox As String, outbox As String, idClient As Integer)
         Dim id As Integer, txt As String = "", p() As String, typ As Byte
         If Read(s, id, txt) <> TYP_HELLO Then Return
@@ -47,9 +47,11 @@ Public Module BankServer
             If typ <> TYP_STARTDATA Then Return
             p = txt.Split("+"c)
             Send(s, TYP_READYRECEIVE, id, p(0) & "+1")
-            Dim data As New MemoryStream, blk() As String
+            Dim data As New MemoryStream, blk() As String = {""}
             Do
-                If Read(s, id, txt) <> TYP_BLOCK Then Return
+                typ = Read(s, id, txt)
+                If typ = TYP_ERR Then Send(s, TYP_ISERROR, id, "") : Continue Do ' spoilt on the line: the client sends it again
+                If typ <> TYP_BLOCK Then Return
                 blk = txt.Split(New Char() {"+"c}, 3)
                 data.Write(cp.GetBytes(blk(2)), 0, CInt(blk(1)))
                 Send(s, TYP_OK, id, "")
@@ -108,9 +110,13 @@ Public Module BankServer
         Dim h = ReadBytes(s, 9)
         id = BitConverter.ToInt32(h, 1)
         Dim t = ReadBytes(s, BitConverter.ToInt32(h, 5) + 2) ' the text, the check byte and the one more
+        Dim bcc As Byte = 0
+        For i = 0 To 7 + t.Length
+            bcc = bcc Xor If(i < 9, h(i), t(i - 9))
+        Next
         ReDim Preserve t(t.Length - 3)
         txt = cp.GetString(Burn(t, id))
-        Return h(0)
+        Return If(bcc = 0, h(0), TYP_ERR) ' the XOR of the header, the text and the check byte is 0
     End Function
 
     Private Function ReadBytes(s As Stream, n As Integer) As Byte()
