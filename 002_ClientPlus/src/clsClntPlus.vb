@@ -1583,26 +1583,29 @@ Public Class clsClntPlus
     End Function
 
     ''' <summary>
-    ''' Runs on a thread-pool thread every 2 ms. Disabling the timer first keeps a slow Work call
-    ''' from overlapping the next tick. It is enabled again at the end unless StopTimer ran in the
-    ''' meantime.
+    ''' Runs on a thread-pool thread every 2 ms. Disabling the timer first stops further ticks, and
+    ''' the lock makes a tick already under way, or one that StartTime schedules during Work, wait,
+    ''' so a slow Work call never overlaps the next tick. It is enabled again at the end unless
+    ''' StopTimer ran in the meantime.
     ''' </summary>
     Private Sub evTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles evTimer.Elapsed
-        evTimer.Enabled = False
-        countTime = countTime - 1
-        If countTime < 1 Then
-            coderror = 5
-            ' Work(True) fires only on the tick that reaches exactly 0. Later ticks go negative
-            ' and do nothing until StartTime sets a new count.
-            If countTime = 0 Then
-                Work(True)
+        SyncLock Me
+            evTimer.Enabled = False
+            countTime = countTime - 1
+            If countTime < 1 Then
+                coderror = 5
+                ' Work(True) fires only on the tick that reaches exactly 0. Later ticks go negative
+                ' and do nothing until StartTime sets a new count.
+                If countTime = 0 Then
+                    Work(True)
+                End If
+            Else
+                DebugLog("[evTimer_Elapsed]: countTime=" + countTime.ToString())
+                ' Between timeouts each tick polls the socket flags. Every received telegram and
+                ' completed send is handled here, not in the socket callbacks.
+                Work(False)
             End If
-        Else
-            DebugLog("[evTimer_Elapsed]: countTime=" + countTime.ToString())
-            ' Between timeouts each tick polls the socket flags. Every received telegram and
-            ' completed send is handled here, not in the socket callbacks.
-            Work(False)
-        End If
-        If Not isTimerStop Then evTimer.Enabled = True Else DebugLog("[evTimer_Elapsed]: Таймер задавлен !")
+            If Not isTimerStop Then evTimer.Enabled = True Else DebugLog("[evTimer_Elapsed]: Таймер задавлен !")
+        End SyncLock
     End Sub
 End Class
